@@ -1,0 +1,60 @@
+Imports System.ComponentModel
+Imports System.Web.Services
+Imports System.Web.Services.Protocols
+Imports System.Xml.Serialization
+
+
+<System.Diagnostics.DebuggerStepThroughAttribute(),  _
+ System.ComponentModel.DesignerCategoryAttribute("code"),  _
+ System.Web.Services.WebServiceBindingAttribute(Name:="ReportsWSSoap", [Namespace]:="http://crosstabs.example/services/crosstabs/")>  _
+Public Class ReportsWS
+    Inherits System.Web.Services.Protocols.SoapHttpClientProtocol
+    
+    Public AuthenticateValue As Authenticate
+    
+    Public Sub New()
+        MyBase.New
+        ' Default endpoint is the local machine; set Url before calling to reach another
+        ' server.
+        Me.Url = "http://localhost/ReportsWS/ReportsWS.asmx"
+    End Sub
+    
+    ''' <summary>
+    ''' The header attribute names the AuthenticateValue field by string, so renaming that field
+    ''' breaks the header binding.
+    ''' </summary>
+    <System.Web.Services.Protocols.SoapHeaderAttribute("AuthenticateValue"),  _
+     System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://crosstabs.example/services/crosstabs/TimeSeriesReport", RequestNamespace:="http://crosstabs.example/services/crosstabs/", ResponseNamespace:="http://crosstabs.example/services/crosstabs/", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+    Public Function TimeSeriesReport(ByVal RequestDoc As String) As String
+        ' The operation name must match the SoapDocumentMethod action; results(0) holds the
+        ' single return value.
+        Dim results() As Object = Me.Invoke("TimeSeriesReport", New Object() {RequestDoc})
+        Return CType(results(0),String)
+    End Function
+    
+    Public Function BeginTimeSeriesReport(ByVal RequestDoc As String, ByVal callback As System.AsyncCallback, ByVal asyncState As Object) As System.IAsyncResult
+        Return Me.BeginInvoke("TimeSeriesReport", New Object() {RequestDoc}, callback, asyncState)
+    End Function
+    
+    Public Function EndTimeSeriesReport(ByVal asyncResult As System.IAsyncResult) As String
+        ' Pass only the IAsyncResult returned by BeginTimeSeriesReport on this same instance;
+        ' a SOAP fault surfaces here rather than in Begin.
+        Dim results() As Object = Me.EndInvoke(asyncResult)
+        Return CType(results(0),String)
+    End Function
+End Class
+
+''' <summary>
+''' Namespace matches the binding namespace so the header serializes into the service's schema.
+''' </summary>
+<System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://crosstabs.example/services/crosstabs/"),  _
+ System.Xml.Serialization.XmlRootAttribute([Namespace]:="http://crosstabs.example/services/crosstabs/", IsNullable:=false)>  _
+Public Class Authenticate
+    Inherits System.Web.Services.Protocols.SoapHeader
+    
+    Public ServerName As String
+    
+    Public UserName As String
+    
+    Public Password As String
+End Class

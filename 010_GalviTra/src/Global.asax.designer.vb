@@ -1,0 +1,6 @@
+Option Strict Off
+Option Explicit On 
+
+Partial Class [Global]
+    Inherits System.Web.HttpApplication
+End Class
