@@ -25,8 +25,8 @@ Public Class WebForm1
             InitializeComponent()
             rptOrdersCT.ReportSource = New OrdersCTService
 
-            Dim logoninfo As TableLogOnInfo
-            Dim conninfo As ConnectionInfo
+            Dim logoninfo As CrystalDecisions.Shared.TableLogOnInfo
+            Dim conninfo As CrystalDecisions.Shared.ConnectionInfo
 
             ' Only the first table's logon is set here; any other tables in the report get no
             ' password from this page.

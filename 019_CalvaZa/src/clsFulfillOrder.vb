@@ -2,7 +2,7 @@ Imports System.Web
 Imports ADODB
 Imports MSXML2
 
-Class clsFulfillOrder
+Public Class clsFulfillOrder
    Inherits System.Web.UI.Page
 
    ''' <summary>
@@ -165,8 +165,8 @@ Cleanup:
       Dim nodeAvail As IXMLDOMNodeList
       Dim nodeQty As IXMLDOMNode
       Dim oBeta2, oAlpha2, oGamma2 As Object
-      Dim AlphaProxy As New AlphaDist.clsAlphaDist
-      Dim BetaProxy As New BetaDist.clsBetaDist
+      Dim AlphaProxy As New GarveVan.clsGarveVan
+      Dim BetaProxy As New GarveVan.clsGarveVan
       Dim GammaProxy As New GarveVan.clsGarveVan
       Dim MiralixRemAlpha As New AlphaWSRem.AlphaDist
       Dim MiralixADOAlpha As New AlphaWSADO.AlphaDist
@@ -1245,8 +1245,8 @@ Cleanup:
       Dim rstDist As Recordset = New Recordset
       Dim doc As New DOMDocument40
       Dim oBeta2, oAlpha2, oGamma2 As Object
-      Dim AlphaProxy As New AlphaDist.clsAlphaDist
-      Dim BetaProxy As New BetaDist.clsBetaDist
+      Dim AlphaProxy As New GarveVan.clsGarveVan
+      Dim BetaProxy As New GarveVan.clsGarveVan
       Dim GammaProxy As New GarveVan.clsGarveVan
       Dim MiralixRemAlpha As New AlphaWSRem.AlphaDist
       Dim MiralixADOAlpha As New AlphaWSADO.AlphaDist

@@ -382,7 +382,7 @@ Public Class clsTestForm
                         End If
                         'Accumulate total for this line item; sentinel is -1
                         If decLineItemTotal > 0 Then
-                            curItemsTotal = CCur(curItemsTotal + decLineItemTotal)
+                            curItemsTotal = CDec(curItemsTotal + decLineItemTotal)
                         ElseIf blnBegTran Then
                             tranAddOrder.Rollback()
                             GoTo leavecmdNewOrder_Click
@@ -638,7 +638,7 @@ leavecmdNewOrder_Click:
 
         ReDim strLineItems(5, 3) 'Initialize array for BulkInsert op
         lngOrderID = CInt(txtOrderID.Text)
-        curItemsTotal = CCur(txtItemsTotal.Text) 'Use original order vice IXVERA_Cust
+        curItemsTotal = CDec(txtItemsTotal.Text) 'Use original order vice IXVERA_Cust
             'copy created to implement SaveChanges
         connCust.ConnectionString = "Data Source=" & strCustServer & ";" & _
             "Initial Catalog=IXVERA_Cust;UID=" & strCustUser & ";PWD=" & strCustPwd
@@ -754,7 +754,7 @@ leavecmdNewOrder_Click:
                     strShipCharge = objShipCost.GetUpsCost("GND", strZip, _
                         CShort(CShort(strLineItems(bytIndex, 3)) + 1))
                     If Val(strShipCharge) > 0 Then
-                        curShipCharge = CCur(curShipCharge + CDec(Val(strShipCharge)))
+                        curShipCharge = CDec(curShipCharge + CDec(Val(strShipCharge)))
                     Else
                         txtAction.Text = strShipCharge & " (suspend order)"
                         txtFreight.Text = ""
@@ -798,7 +798,7 @@ leavecmdNewOrder_Click:
                 Else
                     blnSalesTax = False
                 End If
-                curOrderTotal = CCur(curOrderTotal + curShipCharge)
+                curOrderTotal = CDec(curOrderTotal + curShipCharge)
                 curOrderTotal = Math.Round(curOrderTotal, 2)
                 txtHoldAmt.Text = Format(curOrderTotal, "$#,##0.00")
                 txtOrderTotal.Text = txtHoldAmt.Text

@@ -1,0 +1,26 @@
+#!/usr/bin/env bash
+# Starts the program on this machine: builds it, then serves every application under
+# fastcgi-mono-server4 behind nginx on 127.0.0.1:80, at the virtual paths the code's proxies
+# and links call. Stop with: ./start.sh stop
+set -euo pipefail
+cd "$(dirname "$0")"
+root=$PWD
+run=/tmp/orderfulfilment
+if [ "${1:-}" = stop ]; then
+  [ -f $run/nginx.pid ] && kill "$(cat $run/nginx.pid)" 2>/dev/null || true
+  pkill -f fastcgi-mono-server4 2>/dev/null || true
+  exit 0
+fi
+mkdir -p $run
+export MONO_IOMAP=all
+dotnet build OrderFulfilment.slnx -nologo -v q >/dev/null
+apps=(
+  /CalvaZa:019_CalvaZa/src
+  /GalviTra:010_GalviTra/src
+)
+list=""
+for a in "${apps[@]}"; do list="$list,${a%%:*}:$root/${a#*:}"; done
+nohup fastcgi-mono-server4 /socket=tcp:127.0.0.1:9000 /applications="${list#,}" > $run/fastcgi.log 2>&1 &
+sed "s#@RUN@#$run#g" stubs/web/nginx.conf > $run/nginx.conf
+nginx -c $run/nginx.conf
+echo "serving on http://127.0.0.1/ (logs in $run)"
