@@ -9,9 +9,16 @@ run=/tmp/orderfulfilment
 if [ "${1:-}" = stop ]; then
   [ -f $run/nginx.pid ] && kill "$(cat $run/nginx.pid)" 2>/dev/null || true
   pkill -f fastcgi-mono-server4 2>/dev/null || true
+  pkill -f stubs/sqlserver/tds_server.py 2>/dev/null || true
   exit 0
 fi
 mkdir -p $run
+# The remote hosts that the code names as data sources reach the SQL Server stand-in here.
+for h in remotedb.example MIRALIX-MS7 REPORTS-SRV7; do
+  grep -q " $h\$" /etc/hosts || echo "127.0.0.1 $h" >> /etc/hosts
+done
+pgrep -f stubs/sqlserver/tds_server.py >/dev/null ||
+  nohup python3 stubs/sqlserver/tds_server.py db > $run/sqlserver.log 2>&1 &
 export MONO_IOMAP=all
 dotnet build OrderFulfilment.slnx -nologo -v q >/dev/null
 apps=(

@@ -1,0 +1,1 @@
+IXVERA_Cust.sql

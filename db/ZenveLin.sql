@@ -1,0 +1,1 @@
+IXVERA_Prod.sql

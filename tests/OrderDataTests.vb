@@ -1,0 +1,32 @@
+Imports System.Data.SqlClient
+
+''' <summary>
+''' Jobs that read and write the databases through SqlClient and the SQL Server stand-in.
+''' </summary>
+Module OrderDataTests
+
+    Private Function Scalar(ByVal strDatabase As String, ByVal strSQL As String) As Object
+        Using cnn As New SqlConnection("Data Source=(local);Initial Catalog=" & strDatabase & ";UID=sa;PWD=")
+            cnn.Open()
+            Return New SqlCommand(strSQL, cnn).ExecuteScalar()
+        End Using
+    End Function
+
+    Public Sub TestAddOrderStoresTheOrderAndItsLineItems()
+        ' clsAddOrder is Friend in 019, so the test binds to it late, as the test form's callers would.
+        Dim objAddOrder As Object = Activator.CreateInstance(GetType(CalvaZa.clsFulfillOrder).Assembly.GetType("CalvaZa.clsAddOrder"))
+        Dim lngOrderID As Integer = objAddOrder.AddNewOrder("(local)", "sa", "", 1000002, Now, Date.FromOADate(1), True, 1, 1, 11, False)
+        IsTrue(lngOrderID > 2000, "order ID " & lngOrderID)
+        AreEqual(25D, objAddOrder.AddLineItem("(local)", "sa", "", lngOrderID, 1, 2, "AMPL-0001", 0, 12.5D, 0, 0, 0))
+        AreEqual(1000002, Scalar("IXVERA_Cust", "SELECT CustID FROM Orders WHERE OrderID = " & lngOrderID))
+        AreEqual("AMPL-0001", Scalar("IXVERA_Cust", "SELECT SKU FROM LineItems WHERE StatusID = 11 AND OrderID = " & lngOrderID))
+    End Sub
+
+    Public Sub TestCheckStockReadsTheDistributorsDatabase()
+        Dim strResult As String = New GarveVan.clsGarveVan().CheckStock("(local)", "AlphaDist", "sa", "", "DVDP-0005", True)
+        IsTrue(strResult.Contains("<QuantityInStock>50</QuantityInStock>"), strResult)
+        strResult = New GarveVan.clsGarveVan().CheckStock("(local)", "BetaDist", "sa", "", "NONE-0000", False)
+        AreEqual("Error: BetaDist doesn't recognize SKU NONE-0000", strResult)
+    End Sub
+
+End Module
