@@ -13,17 +13,20 @@ if [ "${1:-}" = stop ]; then
   exit 0
 fi
 mkdir -p $run
-# The remote hosts that the code names as data sources reach the SQL Server stand-in here.
-for h in remotedb.example MIRALIX-MS7 REPORTS-SRV7; do
+# The remote hosts that the code names reach the SQL Server stand-in and the web services here.
+for h in remotedb.example MIRALIX-MS7 REPORTS-SRV7 bankserver.example www.miralix.example www.services.example \
+  www.distservice.example www.services-host.example www.webservices.example www.bankservices.example; do
   grep -q " $h\$" /etc/hosts || echo "127.0.0.1 $h" >> /etc/hosts
 done
 pgrep -f stubs/sqlserver/tds_server.py >/dev/null ||
-  nohup python3 stubs/sqlserver/tds_server.py db > $run/sqlserver.log 2>&1 &
+  nohup python3 stubs/sqlserver/tds_server.py db FentaVex=IXVERA_Cust ZenveLin=IXVERA_Prod > $run/sqlserver.log 2>&1 &
 export MONO_IOMAP=all
 dotnet build OrderFulfilment.slnx -nologo -v q >/dev/null
 apps=(
   /CalvaZa:019_CalvaZa/src
   /GalviTra:010_GalviTra/src
+  /GarveVan:001_GarveVan/src
+  /OmegaWS:015_OmegaWS/src
 )
 list=""
 for a in "${apps[@]}"; do list="$list,${a%%:*}:$root/${a#*:}"; done

@@ -158,7 +158,7 @@ Friend Class clsAddOrder
 
         ' Dates go into the SQL text in the Date's default string form, so SQL Server must be able
         ' to parse that format.
-        strSQL = "INSERT Orders(CustID, OrderDate, RequiredShipDate, PartialShipOK, CardID, ShipTypeID, " & _
+        strSQL = "INSERT Orders(CustID, OrderDate, RequiredShipDate, PartialShipOK, CardID, ShipToID, ShipTypeID, " & _
                 "SalesTaxApplies, StatusID) VALUES(" & intCustID & ", '" & datOrderDate & "' , "
 
         ' Any required date in year 1899, such as #12/30/1899#, stores NULL. A default Date (year
@@ -169,7 +169,7 @@ Friend Class clsAddOrder
             strSQL = strSQL & "'" & datRequiredDate & "'"
         End If
 
-        strSQL = strSQL & ", " & strPartial & ", " & bytCardID & ", " & bytShipTypeID & ", " & strTax & ", 11)"
+        strSQL = strSQL & ", " & strPartial & ", " & bytCardID & ", " & bytShipToID & ", " & bytShipTypeID & ", " & strTax & ", 11)"
 
         With cmdOrder
             .CommandText = strSQL

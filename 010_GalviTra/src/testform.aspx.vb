@@ -155,6 +155,7 @@ Public Class clsTestForm
 
         txtAction.Text = "Click Create Order to generate a new random order."
         chkUseWS.Visible = True
+        blnUseWS = chkUseWS.Checked : blnUseMiraLix = chkUseMiraLix.Checked : blnGetUPSCharge = chkGetUPS.Checked
 
     End Sub
 
@@ -298,7 +299,7 @@ Public Class clsTestForm
         ' Customer ID always has at least 1 card; assign one at random based on the
         ' number of cards returned above
         If intCtr > 1 Then
-            bytCardID = CByte((intCtr + 1) * Rnd())
+            bytCardID = CByte(intCtr * Rnd())
             If bytCardID < 1 Then bytCardID = 1
         Else
             bytCardID = 1
@@ -314,7 +315,7 @@ Public Class clsTestForm
         End With
         If intShipTos > 1 Then
             Randomize()
-            bytShipToID = CByte(1 + intShipTos * Rnd())
+            bytShipToID = CByte(intShipTos * Rnd())
             If bytShipToID < 1 Then bytShipToID = 1
         Else
             bytShipToID = 1

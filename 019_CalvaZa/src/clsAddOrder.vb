@@ -61,7 +61,7 @@ Friend Class clsAddOrder
 			strSalesTax = "0"
 		End If
 		
-		strQuery = "INSERT Orders(CustID, OrderDate, RequiredShipDate, PartialShipOK, " & "CardID, ShipTypeID, SalesTaxApplies, StatusID) " & "VALUES(" & intCustID & ", '" & datOrderDate & "' , "
+		strQuery = "INSERT Orders(CustID, OrderDate, RequiredShipDate, PartialShipOK, " & "CardID, ShipToID, ShipTypeID, SalesTaxApplies, StatusID) " & "VALUES(" & intCustID & ", '" & datOrderDate & "' , "
 		
 		' Any required date in 1899 counts as "no date" and is stored as NULL.
 		If Year(datRequiredDate) = 1899 Then
@@ -70,7 +70,7 @@ Friend Class clsAddOrder
 			strQuery = strQuery & "'" & datRequiredDate & "'"
 		End If
 		
-		strQuery = strQuery & ", " & strPartialShip & ", " & bytCardID & ", " & bytShipTypeID & ", " & strSalesTax & ", 11)"
+		strQuery = strQuery & ", " & strPartialShip & ", " & bytCardID & ", " & bytShipToID & ", " & bytShipTypeID & ", " & strSalesTax & ", 11)"
 		
 		
 		With cmd

@@ -174,6 +174,7 @@ Public Class clsTestForm
         txtHelp.Text &= "Note: True in the 'Out?' line items column indicates that the item is outsourced to one of the three distributors (ALPH, BETA, or GAMM) for drop shipment to the customer."
         txtAction.Text = "Click Create Order to generate a new random order."
         chkUseWS.Visible = True
+        blnUseWS = chkUseWS.Checked : blnUseMiraLix = chkUseMiraLix.Checked : blnGetUPSCharge = chkGetUPS.Checked
     End Sub
 
 #Region "Button Clicks"
@@ -279,7 +280,7 @@ Public Class clsTestForm
             intCardCount = CShort(.ExecuteScalar)
         End With
         If intCardCount > 1 Then
-            bytCardID = CByte((intCardCount + 1) * Rnd())
+            bytCardID = CByte(intCardCount * Rnd())
             If bytCardID < 1 Then bytCardID = 1
         Else
             bytCardID = 1
@@ -293,7 +294,7 @@ Public Class clsTestForm
         End With
         If shpShipToID > 1 Then
             Randomize()
-            bytShipToID = 1 + shpShipToID * Rnd()
+            bytShipToID = shpShipToID * Rnd()
             If bytShipToID < 1 Then bytShipToID = 1
         Else
             bytShipToID = 1

@@ -7,7 +7,9 @@ and result sets) and hands every statement to Python's sqlite3, one in-memory da
 db/NAME.sql file of the project (the database name of the connection string picks it).
 Only the T-SQL that the program sends and sqlite lacks is rewritten (see rewrite()).
 
-    python3 tds_server.py DB_DIR [PORT]
+    python3 tds_server.py DB_DIR [NAME=OTHER ...]
+
+NAME=OTHER makes database NAME another name of database OTHER (the same data).
 """
 import calendar
 import datetime
@@ -610,7 +612,10 @@ class Server(socketserver.ThreadingTCPServer):
 
 if __name__ == "__main__":
     load_databases(sys.argv[1])
-    port = int(sys.argv[2]) if len(sys.argv) > 2 else 1433
+    for alias in sys.argv[2:]:
+        name, other = alias.lower().split("=")
+        DATABASES[name] = DATABASES[other]
+    port = 1433
     with Server(("127.0.0.1", port), Session) as server:
         print("SQL Server stand-in on 127.0.0.1:%d, databases: %s" % (port, ", ".join(sorted(DATABASES))),
               flush=True)

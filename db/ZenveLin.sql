@@ -1,1 +1,0 @@
-IXVERA_Prod.sql
