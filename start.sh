@@ -10,16 +10,18 @@ if [ "${1:-}" = stop ]; then
   [ -f $run/nginx.pid ] && kill "$(cat $run/nginx.pid)" 2>/dev/null || true
   pkill -f fastcgi-mono-server4 2>/dev/null || true
   pkill -f stubs/sqlserver/tds_server.py 2>/dev/null || true
+  pkill -f stubs/ups/ups_rates.py 2>/dev/null || true
   exit 0
 fi
 mkdir -p $run
 # The remote hosts that the code names reach the SQL Server stand-in and the web services here.
-for h in remotedb.example MIRALIX-MS7 REPORTS-SRV7 bankserver.example www.miralix.example www.services.example \
+for h in remotedb.example MIRALIX-MS7 REPORTS-SRV7 bankserver.example www.ups.com www.miralix.example www.services.example \
   www.distservice.example www.services-host.example www.webservices.example www.bankservices.example; do
   grep -q " $h\$" /etc/hosts || echo "127.0.0.1 $h" >> /etc/hosts
 done
 pgrep -f stubs/sqlserver/tds_server.py >/dev/null ||
   nohup python3 stubs/sqlserver/tds_server.py db FentaVex=IXVERA_Cust ZenveLin=IXVERA_Prod > $run/sqlserver.log 2>&1 &
+pgrep -f stubs/ups/ups_rates.py >/dev/null || nohup python3 stubs/ups/ups_rates.py > $run/ups.log 2>&1 &
 export MONO_IOMAP=all
 dotnet build OrderFulfilment.slnx -nologo -v q >/dev/null
 apps=(

@@ -5,16 +5,20 @@ Imports System.Data.SqlClient
 ''' </summary>
 Module OrderDataTests
 
-    Private Function Scalar(ByVal strDatabase As String, ByVal strSQL As String) As Object
+    Friend Function Scalar(ByVal strDatabase As String, ByVal strSQL As String) As Object
         Using cnn As New SqlConnection("Data Source=(local);Initial Catalog=" & strDatabase & ";UID=sa;PWD=")
             cnn.Open()
             Return New SqlCommand(strSQL, cnn).ExecuteScalar()
         End Using
     End Function
 
+    ''' <summary>019's Friend classes (clsAddOrder, clsUpdateOrder), bound late as the forms' callers would.</summary>
+    Friend Function CalvaZaObject(ByVal strClass As String) As Object
+        Return Activator.CreateInstance(GetType(CalvaZa.clsFulfillOrder).Assembly.GetType("CalvaZa." & strClass))
+    End Function
+
     Public Sub TestAddOrderStoresTheOrderAndItsLineItems()
-        ' clsAddOrder is Friend in 019, so the test binds to it late, as the test form's callers would.
-        Dim objAddOrder As Object = Activator.CreateInstance(GetType(CalvaZa.clsFulfillOrder).Assembly.GetType("CalvaZa.clsAddOrder"))
+        Dim objAddOrder As Object = CalvaZaObject("clsAddOrder")
         Dim lngOrderID As Integer = objAddOrder.AddNewOrder("(local)", "sa", "", 1000002, Now, Date.FromOADate(1), True, 1, 1, 11, False)
         IsTrue(lngOrderID > 2000, "order ID " & lngOrderID)
         AreEqual(25D, objAddOrder.AddLineItem("(local)", "sa", "", lngOrderID, 1, 2, "AMPL-0001", 0, 12.5D, 0, 0, 0))

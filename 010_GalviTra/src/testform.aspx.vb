@@ -155,7 +155,7 @@ Public Class clsTestForm
 
         txtAction.Text = "Click Create Order to generate a new random order."
         chkUseWS.Visible = True
-        blnUseWS = chkUseWS.Checked : blnUseMiraLix = chkUseMiraLix.Checked : blnGetUPSCharge = chkGetUPS.Checked
+        blnUseWS = chkUseWS.Checked : blnUseMiraLix = chkUseMiraLix.Checked : blnGetUPSCharge = chkGetUPS.Checked : strZipCode = txtZipCode.Text
 
     End Sub
 

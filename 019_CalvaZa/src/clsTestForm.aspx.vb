@@ -174,7 +174,7 @@ Public Class clsTestForm
         txtHelp.Text &= "Note: True in the 'Out?' line items column indicates that the item is outsourced to one of the three distributors (ALPH, BETA, or GAMM) for drop shipment to the customer."
         txtAction.Text = "Click Create Order to generate a new random order."
         chkUseWS.Visible = True
-        blnUseWS = chkUseWS.Checked : blnUseMiraLix = chkUseMiraLix.Checked : blnGetUPSCharge = chkGetUPS.Checked
+        blnUseWS = chkUseWS.Checked : blnUseMiraLix = chkUseMiraLix.Checked : blnGetUPSCharge = chkGetUPS.Checked : strZipCode = txtZipCode.Text
     End Sub
 
 #Region "Button Clicks"
