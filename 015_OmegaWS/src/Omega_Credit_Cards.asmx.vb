@@ -19,7 +19,7 @@ Public Class CardTransactionService
 
 #Region " Funds Availability "
 
-    <WebMethod()> _
+    <WebMethod(), SoapHeader("Credentials")> _
     Public Function VerifyCredit(ByVal lngRefNum As Integer, ByVal strIssuer As String, ByVal strCardNumber As String, ByVal strCardName As String, ByVal strZipCode As String, ByVal strExpDate As String, ByVal curTransactAmt As Decimal, ByVal blnApplyHold As Boolean, ByVal blnUseWS As Boolean) As String
 
         ' Creates an absence of money transaction and applies holds for the amount if requested
