@@ -16,7 +16,8 @@ fi
 mkdir -p $run
 # The remote hosts that the code names reach the SQL Server stand-in and the web services here.
 for h in remotedb.example MIRALIX-MS7 REPORTS-SRV7 bankserver.example www.ups.com www.miralix.example www.services.example \
-  www.distservice.example www.services-host.example www.webservices.example www.bankservices.example; do
+  www.distservice.example www.services-host.example www.webservices.example www.bankservices.example \
+  www.crosstab-samples.example www.miralix.ws; do
   grep -q " $h\$" /etc/hosts || echo "127.0.0.1 $h" >> /etc/hosts
 done
 pgrep -f stubs/sqlserver/tds_server.py >/dev/null ||
@@ -29,6 +30,8 @@ apps=(
   /GalviTra:010_GalviTra/src
   /GarveVan:001_GarveVan/src
   /OmegaWS:015_OmegaWS/src
+  /ReportsWS:020_ReportsWS/src
+  /ctreports:017_ctreports/src
 )
 list=""
 for a in "${apps[@]}"; do list="$list,${a%%:*}:$root/${a#*:}"; done

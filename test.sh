@@ -1,13 +1,13 @@
 #!/usr/bin/env bash
-# Builds every part and runs the VB tests under Mono.
+# Builds every part and runs the VB tests under Mono, with the program started (./start.sh) so
+# that the tests reach the databases and web services; stops it again if it started it here.
 set -euo pipefail
 cd "$(dirname "$0")"
 export MONO_IOMAP=all
 dotnet build OrderFulfilment.slnx -nologo -v q
-# The tests reach the databases through the SQL Server stand-in on 127.0.0.1:1433.
 if ! pgrep -f stubs/sqlserver/tds_server.py >/dev/null; then
-  python3 stubs/sqlserver/tds_server.py db FentaVex=IXVERA_Cust ZenveLin=IXVERA_Prod > /tmp/sqlserver-test.log 2>&1 & srv=$!
-  trap "kill $srv" EXIT
+  ./start.sh >/dev/null
+  trap "./start.sh stop" EXIT
   sleep 2
 fi
 mono tests/bin/Tests.exe "$@"

@@ -6,7 +6,7 @@ Imports System.Xml.Serialization
 
 <System.Diagnostics.DebuggerStepThroughAttribute(),  _
  System.ComponentModel.DesignerCategoryAttribute("code"),  _
- System.Web.Services.WebServiceBindingAttribute(Name:="ReportsWSSoap", [Namespace]:="http://crosstabs.example/services/crosstabs/")>  _
+ System.Web.Services.WebServiceBindingAttribute(Name:="ReportsWSSoap", [Namespace]:="http://crosstab-samples.example/services/crosstabs/")>  _
 Public Class ReportsWS
     Inherits System.Web.Services.Protocols.SoapHttpClientProtocol
     
@@ -24,7 +24,7 @@ Public Class ReportsWS
     ''' breaks the header binding.
     ''' </summary>
     <System.Web.Services.Protocols.SoapHeaderAttribute("AuthenticateValue"),  _
-     System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://crosstabs.example/services/crosstabs/TimeSeriesReport", RequestNamespace:="http://crosstabs.example/services/crosstabs/", ResponseNamespace:="http://crosstabs.example/services/crosstabs/", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+     System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://crosstab-samples.example/services/crosstabs/TimeSeriesReport", RequestNamespace:="http://crosstab-samples.example/services/crosstabs/", ResponseNamespace:="http://crosstab-samples.example/services/crosstabs/", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
     Public Function TimeSeriesReport(ByVal RequestDoc As String) As String
         ' The operation name must match the SoapDocumentMethod action; results(0) holds the
         ' single return value.
@@ -47,8 +47,8 @@ End Class
 ''' <summary>
 ''' Namespace matches the binding namespace so the header serializes into the service's schema.
 ''' </summary>
-<System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://crosstabs.example/services/crosstabs/"),  _
- System.Xml.Serialization.XmlRootAttribute([Namespace]:="http://crosstabs.example/services/crosstabs/", IsNullable:=false)>  _
+<System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://crosstab-samples.example/services/crosstabs/"),  _
+ System.Xml.Serialization.XmlRootAttribute([Namespace]:="http://crosstab-samples.example/services/crosstabs/", IsNullable:=false)>  _
 Public Class Authenticate
     Inherits System.Web.Services.Protocols.SoapHeader
     

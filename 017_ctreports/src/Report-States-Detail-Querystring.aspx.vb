@@ -77,7 +77,7 @@ Public Class frmOrders2
     ''' Chooses a default column count for each interval. The indexes assume the item order of both
     ''' ddlInterval and ddlDataCols, so reordering either list changes the defaults.
     ''' </summary>
-    Private Sub ddlInterval_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ddlInterval_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ddlInterval.SelectedIndexChanged
         With ddlInterval
             strInterval = .SelectedItem.ToString
             If .SelectedIndex = 0 Then

@@ -46,7 +46,7 @@ Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs
    txtPassword.Text = "<db-password>"
 End Sub
 
-Private Sub ddlInterval_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+Private Sub ddlInterval_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ddlInterval.SelectedIndexChanged
    With ddlInterval
       strInterval = .SelectedItem.ToString
 

@@ -106,20 +106,20 @@ Public Class frmCTReport
         Dim strInterval As String
         Dim dblMonthNum As Double
         strInterval = ddlInterval.SelectedItem.ToString
-        ' Quarters start on day 1 of month 1, 3, 6 or 9; other months fall back to the nearest
-        ' earlier one in that set, for example 11 to index 8 and 5 to index 2.
+        ' Quarters start on day 1 of month 1, 4, 7 or 10; other months fall back to the nearest
+        ' earlier one in that set, for example 11 to index 9 and 5 to index 3.
         If strInterval = "Quarter" Then
             ddlDay.SelectedIndex = 0
-            If InStr("1369", ddlMonth.SelectedItem.Value.ToString) = 0 Then
+            If InStr("14710", ddlMonth.SelectedItem.Value.ToString) = 0 Then
                 dblMonthNum = Val(ddlMonth.SelectedItem.Value.ToString)
                 If dblMonthNum > 9 Then
-                    ddlMonth.SelectedIndex = 8
+                    ddlMonth.SelectedIndex = 9
                 Else
                     If dblMonthNum > 6 Then
-                        ddlMonth.SelectedIndex = 5
+                        ddlMonth.SelectedIndex = 6
                     Else
                         If dblMonthNum > 3 Then
-                            ddlMonth.SelectedIndex = 2
+                            ddlMonth.SelectedIndex = 3
                         Else
                             ddlMonth.SelectedIndex = 0
                         End If

@@ -158,15 +158,15 @@ Public Class frmCTReport
         If s = "Quarter" Then
             ' Default to first day of the quarter
             ddlDay.SelectedIndex = 0
-            ' If month isn't 1, 3, 6 or 9, select nearest quarter start
-            If InStr("1369", ddlMonth.SelectedItem.Value.ToString) = 0 Then
+            ' If month isn't 1, 4, 7 or 10, select nearest quarter start
+            If InStr("14710", ddlMonth.SelectedItem.Value.ToString) = 0 Then
                 dbl = Val(ddlMonth.SelectedItem.Value.ToString)
                 If dbl > 9 Then
-                    ddlMonth.SelectedIndex = 8
+                    ddlMonth.SelectedIndex = 9
                 ElseIf dbl > 6 Then
-                    ddlMonth.SelectedIndex = 5
+                    ddlMonth.SelectedIndex = 6
                 ElseIf dbl > 3 Then
-                    ddlMonth.SelectedIndex = 2
+                    ddlMonth.SelectedIndex = 3
                 Else
                     ddlMonth.SelectedIndex = 0
                 End If

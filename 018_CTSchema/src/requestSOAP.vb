@@ -11,7 +11,7 @@ Imports System.Xml.Serialization
 ''' Fields are serialized as child elements in declaration order, so reordering them changes the
 ''' request document.
 ''' </summary>
-<System.Xml.Serialization.XmlRoot("crosstab", [Namespace]:="http://crosstab-reports.example/services/crosstabs/request", IsNullable:=false)>  _
+<System.Xml.Serialization.XmlRoot("crosstab", [Namespace]:="http://crosstab-samples.example/services/crosstabs/request", IsNullable:=false)>  _
 Public Class clsCT_Untyped
 	
 	Public title As String
@@ -56,7 +56,7 @@ End Class
 ''' This has the same root name and namespace as clsCT_Untyped, so both produce one document
 ''' shape. Only the text of the timeseries values differs.
 ''' </summary>
-<System.Xml.Serialization.XmlRoot("crosstab", [Namespace]:="http://crosstab-reports.example/services/crosstabs/request", IsNullable:=false)>  _
+<System.Xml.Serialization.XmlRoot("crosstab", [Namespace]:="http://crosstab-samples.example/services/crosstabs/request", IsNullable:=false)>  _
 Public Class clsCT_Typed
 	
 	Public title As String
@@ -105,7 +105,7 @@ Namespace RemReports
 	
 	<System.ComponentModel.DesignerCategoryAttribute("code"),  _
 	 System.Diagnostics.DebuggerStepThroughAttribute(),  _
-	 System.Web.Services.WebServiceBindingAttribute(Name:="ReportsWSSoap", [Namespace]:="http://crosstab-reports.example/services/crosstabs/")>  _
+	 System.Web.Services.WebServiceBindingAttribute(Name:="ReportsWSSoap", [Namespace]:="http://crosstab-samples.example/services/crosstabs/")>  _
 	Public Class ReportsWS
 		Inherits System.Web.Services.Protocols.SoapHttpClientProtocol
 		
@@ -128,7 +128,7 @@ Namespace RemReports
 		''' is Nothing.
 		''' </summary>
 		<System.Web.Services.Protocols.SoapHeaderAttribute("AuthenticateValue", Required:=False),  _
-		 System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://crosstab-reports.example/services/crosstabs/TimeSeriesValidated", RequestNamespace:="http://crosstab-reports.example/services/crosstabs/", ResponseNamespace:="http://crosstab-reports.example/services/crosstabs/", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+		 System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://crosstab-samples.example/services/crosstabs/TimeSeriesValidated", RequestNamespace:="http://crosstab-samples.example/services/crosstabs/", ResponseNamespace:="http://crosstab-samples.example/services/crosstabs/", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
 		Public Function TimeSeriesValidated(ByVal RequestDoc As String) As String
 			' The name passed to Invoke must match this web method's name. results(0) holds the
 			' unwrapped return value.
@@ -149,7 +149,7 @@ Namespace RemReports
 			Return CType(results(0),String)
 		End Function
 		
-		<System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://crosstab-reports.example/services/crosstabs/TimeSeriesReport", RequestNamespace:="http://crosstab-reports.example/services/crosstabs/", ResponseNamespace:="http://crosstab-reports.example/services/crosstabs/", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped),  _
+		<System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://crosstab-samples.example/services/crosstabs/TimeSeriesReport", RequestNamespace:="http://crosstab-samples.example/services/crosstabs/", ResponseNamespace:="http://crosstab-samples.example/services/crosstabs/", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped),  _
 		 System.Web.Services.Protocols.SoapHeaderAttribute("AuthenticateValue", Required:=False)>  _
 		Public Function TimeSeriesReport(ByVal RequestDoc As String) As String
 			Dim results() As Object = Me.Invoke("TimeSeriesReport", New Object() {RequestDoc})
@@ -170,8 +170,8 @@ Namespace RemReports
 	''' This is a distinct type from IXVERAReports.Authenticate, so an instance of one cannot be
 	''' assigned to the other proxy.
 	''' </summary>
-	<System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://crosstab-reports.example/services/crosstabs/"),  _
-	 System.Xml.Serialization.XmlRootAttribute([Namespace]:="http://crosstab-reports.example/services/crosstabs/", IsNullable:=false)>  _
+	<System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://crosstab-samples.example/services/crosstabs/"),  _
+	 System.Xml.Serialization.XmlRootAttribute([Namespace]:="http://crosstab-samples.example/services/crosstabs/", IsNullable:=false)>  _
 	Public Class Authenticate
 		Inherits System.Web.Services.Protocols.SoapHeader
 		
@@ -187,7 +187,7 @@ Namespace IXVERAReports
 	
 	<System.ComponentModel.DesignerCategoryAttribute("code"),  _
 	 System.Diagnostics.DebuggerStepThroughAttribute(),  _
-	 System.Web.Services.WebServiceBindingAttribute(Name:="ReportsWSSoap", [Namespace]:="http://crosstab-reports.example/services/crosstabs/")>  _
+	 System.Web.Services.WebServiceBindingAttribute(Name:="ReportsWSSoap", [Namespace]:="http://crosstab-samples.example/services/crosstabs/")>  _
 	Public Class ReportsWS
 		Inherits System.Web.Services.Protocols.SoapHttpClientProtocol
 		
@@ -200,7 +200,7 @@ Namespace IXVERAReports
 			Me.Url = "http://localhost/reportsws/reportsws.asmx"
 		End Sub
 		
-		<System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://crosstab-reports.example/services/crosstabs/TimeSeriesValidated", RequestNamespace:="http://crosstab-reports.example/services/crosstabs/", ResponseNamespace:="http://crosstab-reports.example/services/crosstabs/", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped),  _
+		<System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://crosstab-samples.example/services/crosstabs/TimeSeriesValidated", RequestNamespace:="http://crosstab-samples.example/services/crosstabs/", ResponseNamespace:="http://crosstab-samples.example/services/crosstabs/", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped),  _
 		 System.Web.Services.Protocols.SoapHeaderAttribute("AuthenticateValue", Required:=False)>  _
 		Public Function TimeSeriesValidated(ByVal RequestDoc As String) As String
 			Dim results() As Object = Me.Invoke("TimeSeriesValidated", New Object() {RequestDoc})
@@ -216,7 +216,7 @@ Namespace IXVERAReports
 			Return CType(results(0),String)
 		End Function
 		
-		<System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://crosstab-reports.example/services/crosstabs/TimeSeriesReport", RequestNamespace:="http://crosstab-reports.example/services/crosstabs/", ResponseNamespace:="http://crosstab-reports.example/services/crosstabs/", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped),  _
+		<System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://crosstab-samples.example/services/crosstabs/TimeSeriesReport", RequestNamespace:="http://crosstab-samples.example/services/crosstabs/", ResponseNamespace:="http://crosstab-samples.example/services/crosstabs/", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped),  _
 		 System.Web.Services.Protocols.SoapHeaderAttribute("AuthenticateValue", Required:=False)>  _
 		Public Function TimeSeriesReport(ByVal RequestDoc As String) As String
 			Dim results() As Object = Me.Invoke("TimeSeriesReport", New Object() {RequestDoc})
@@ -233,8 +233,8 @@ Namespace IXVERAReports
 		End Function
 	End Class
 	
-	<System.Xml.Serialization.XmlRootAttribute([Namespace]:="http://crosstab-reports.example/services/crosstabs/", IsNullable:=false),  _
-	 System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://crosstab-reports.example/services/crosstabs/")>  _
+	<System.Xml.Serialization.XmlRootAttribute([Namespace]:="http://crosstab-samples.example/services/crosstabs/", IsNullable:=false),  _
+	 System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://crosstab-samples.example/services/crosstabs/")>  _
 	Public Class Authenticate
 		Inherits System.Web.Services.Protocols.SoapHeader
 		

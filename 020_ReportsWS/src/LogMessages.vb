@@ -69,7 +69,7 @@ Public Class LogMessages
   End Function
 
   Public Overrides Sub Initialize(ByVal initializer As Object)
-    Me.strLogFile = initializer.ToString
+    Me.strLogFile = Path.Combine(Path.GetTempPath(), Path.GetFileName(initializer.ToString.Replace("\"c, "/"c)))
   End Sub
 
   ''' <summary>

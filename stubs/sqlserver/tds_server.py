@@ -30,6 +30,7 @@ DATABASES = {}
 class SmallInt(int): pass
 class TinyInt(int): pass
 class Bit(int): pass
+class Float(float): pass  # a float column; other floats come from arithmetic on money
 
 
 def _parse_date(text):
@@ -40,6 +41,8 @@ def _parse_date(text):
             return datetime.datetime.strptime(text, fmt)
         except ValueError:
             pass
+    if re.search(r"[AP]M$", text, re.I):  # "00:00:00AM": a 24-hour time with a stray AM/PM
+        return _parse_date(re.sub(r"\s*[AP]M$", "", text, flags=re.I))
     return None
 
 
@@ -53,7 +56,7 @@ sqlite3.register_converter("tinyint", lambda b: TinyInt(_number(b)))
 sqlite3.register_converter("bit", lambda b: Bit(_number(b) != 0))
 for _name in ("money", "smallmoney", "decimal", "numeric"):
     sqlite3.register_converter(_name, lambda b: decimal.Decimal(b.decode()))
-sqlite3.register_converter("float", lambda b: float(b))
+sqlite3.register_converter("float", lambda b: Float(b))
 sqlite3.register_converter("datetime", lambda b: _parse_date(b.decode()) or b.decode())
 sqlite3.register_converter("smalldatetime", lambda b: _parse_date(b.decode()) or b.decode())
 sqlite3.register_adapter(decimal.Decimal, float)
@@ -239,10 +242,10 @@ def column_kind(values):
             kinds.add("smallint")
         elif isinstance(v, int):
             kinds.add("bigint" if not -2 ** 31 <= v < 2 ** 31 else "int")
-        elif isinstance(v, decimal.Decimal):
-            kinds.add("money")
-        elif isinstance(v, float):
+        elif isinstance(v, Float):
             kinds.add("float")
+        elif isinstance(v, (decimal.Decimal, float)):
+            kinds.add("money")
         elif isinstance(v, datetime.datetime):
             kinds.add("datetime")
         elif isinstance(v, bytes):
@@ -598,6 +601,8 @@ class Session(socketserver.BaseRequestHandler):
 
     @staticmethod
     def bind(value):
+        if isinstance(value, str) and re.match(r"^(\d{1,2}/\d{1,2}/\d{4}|\d{4}-\d{2}-\d{2})[ T\d:.APM]*$", value, re.I):
+            value = _parse_date(value.replace("T", " ")) or value  # SQL Server reads date text as a date
         if isinstance(value, datetime.datetime):
             return value.strftime("%Y-%m-%d %H:%M:%S")
         if isinstance(value, decimal.Decimal):

@@ -12,7 +12,7 @@ Namespace RemReports
     
     <System.Diagnostics.DebuggerStepThroughAttribute(),  _
      System.ComponentModel.DesignerCategoryAttribute("code"),  _
-     System.Web.Services.WebServiceBindingAttribute(Name:="ReportsWSSoap", [Namespace]:="http://miralix.ws/services/crosstabs/")>  _
+     System.Web.Services.WebServiceBindingAttribute(Name:="ReportsWSSoap", [Namespace]:="http://crosstab-samples.example/services/crosstabs/")>  _
     Public Class ReportsWS
         Inherits System.Web.Services.Protocols.SoapHttpClientProtocol
         
@@ -23,7 +23,7 @@ Namespace RemReports
             Me.Url = "http://www.miralix.ws/reportsws/reportsws.asmx"
         End Sub
         
-        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://miralix.ws/services/crosstabs/TimeSeriesReport", RequestNamespace:="http://miralix.ws/services/crosstabs/", ResponseNamespace:="http://miralix.ws/services/crosstabs/", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped),  _
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://crosstab-samples.example/services/crosstabs/TimeSeriesReport", RequestNamespace:="http://crosstab-samples.example/services/crosstabs/", ResponseNamespace:="http://crosstab-samples.example/services/crosstabs/", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped),  _
          System.Web.Services.Protocols.SoapHeaderAttribute("AuthenticateValue")>  _
         Public Function TimeSeriesReport(ByVal RequestDoc As String) As String
             Dim results() As Object = Me.Invoke("TimeSeriesReport", New Object() {RequestDoc})
@@ -41,8 +41,8 @@ Namespace RemReports
     End Class
     
     '''<remarks/>
-    <System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://miralix.ws/services/crosstabs/"),  _
-     System.Xml.Serialization.XmlRootAttribute([Namespace]:="http://miralix.ws/services/crosstabs/", IsNullable:=false)>  _
+    <System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://crosstab-samples.example/services/crosstabs/"),  _
+     System.Xml.Serialization.XmlRootAttribute([Namespace]:="http://crosstab-samples.example/services/crosstabs/", IsNullable:=false)>  _
     Public Class Authenticate
         Inherits System.Web.Services.Protocols.SoapHeader
         

@@ -1,0 +1,69 @@
+Imports System.Xml
+
+''' <summary>
+''' 020's crosstab service through 007's proxy, on the started program: each interval's columns,
+''' the cells against the seed's orders, the totals and null-to-zero.
+''' </summary>
+Module ReportsTests
+
+    Private Function Report(ByVal strRowsBy As String, ByVal strStart As String, ByVal strInterval As String, ByVal intCols As Integer, _
+                            Optional ByVal strNullToZero As String = "Yes") As XmlDocument
+        Dim objWS As New CT_Harness.ReportsWS.ReportsWS
+        objWS.AuthenticateValue = New CT_Harness.ReportsWS.Authenticate
+        objWS.AuthenticateValue.ServerName = "(local)"
+        Dim strRequest As String = "<crosstab xmlns='http://crosstab-samples.example/services/crosstabs/request' >" & vbCrLf & _
+            "<title>Test</title>" & vbCrLf & "<timeseries>" & vbCrLf & "<datatable>Orders</datatable>" & vbCrLf & _
+            "<rowsby>" & strRowsBy & "</rowsby>" & vbCrLf & "<startdate>" & strStart & "</startdate>" & vbCrLf & _
+            "<starttime>00:00:00AM</starttime>" & vbCrLf & "<interval>" & strInterval & "</interval>" & vbCrLf & _
+            "<datacolumns>" & intCols & "</datacolumns>" & vbCrLf & "<count>false</count>" & vbCrLf & "<avgvalue>false</avgvalue>" & vbCrLf & _
+            "<rowtotals>true</rowtotals>" & vbCrLf & "<coltotals>true</coltotals>" & vbCrLf & "<nulltozero>" & strNullToZero & "</nulltozero>" & vbCrLf & _
+            "<format>XML</format>" & vbCrLf & "</timeseries>" & vbCrLf & "</crosstab>"
+        Dim objDoc As New XmlDocument
+        objDoc.LoadXml(objWS.TimeSeriesReport(strRequest))
+        Return objDoc
+    End Function
+
+    Private Function Cell(ByVal objDoc As XmlDocument, ByVal strId As String) As String
+        Return objDoc.SelectSingleNode("//*[@id='" & strId & "']").InnerText
+    End Function
+
+    ' The seed's orders summed as the report sums them, from @Start up to but not including @End.
+    Private Function Amount(ByVal strJoinWhere As String, ByVal strStart As String, ByVal strEnd As String) As String
+        Dim objSum As Object = Scalar("IXVERA_Cust", "SELECT ROUND(SUM(Quantity * UnitPrice), 0) FROM Customers INNER JOIN Orders ON Customers.CustID = Orders.CustID " & _
+            "INNER JOIN LineItems ON Orders.OrderID = LineItems.OrderID WHERE " & strJoinWhere & " AND OrderDate >= '" & strStart & "' AND OrderDate < '" & strEnd & "'")
+        Return If(IsDBNull(objSum), "0", Format(CDec(objSum), "#,##0"))
+    End Function
+
+    Public Sub TestEachIntervalSumsTheSeedsOrders()
+        Dim objDoc As XmlDocument = Report("State", "1/1/2001", "Quarter", 4)
+        AreEqual(Amount("State = 'IA'", "2001-04-01", "2001-07-01"), Cell(objDoc, "st_IA_2001Q2"))
+        objDoc = Report("Category", "1/1/2001", "Month", 12)
+        AreEqual(Amount("SUBSTRING(SKU, 1, 4) = 'DVDP'", "2001-03-01", "2001-04-01"), Cell(objDoc, "cat_DVDP_Mar 2001"))
+        objDoc = Report("State", "1/1/2001", "Week", 5)
+        AreEqual(Amount("State = 'KS'", "2001-01-14", "2001-01-21"), Cell(objDoc, "st_KS_2001W3"))
+        objDoc = Report("Category", "3/4/2001", "Day", 7)
+        AreEqual(Amount("SUBSTRING(SKU, 1, 4) = 'SPKB'", "2001-03-05", "2001-03-06"), Cell(objDoc, "cat_SPKB_3/5/2001"))
+    End Sub
+
+    Public Sub TestTotalsAddUpRowsAndColumns()
+        Dim objDoc As XmlDocument = Report("State", "1/1/2001", "Quarter", 4)
+        Dim intRow, intColumn, intAll As Integer
+        For Each strQuarter As String In New String() {"2001Q1", "2001Q2", "2001Q3", "2001Q4"}
+            intRow += CInt(Cell(objDoc, "st_KS_" & strQuarter).Replace("$", ""))
+        Next
+        AreEqual(intRow, CInt(Cell(objDoc, "total_row4").Replace("$", "")))
+        For Each strState As String In New String() {"CO", "IA", "KS", "MO", "MT", "ND", "NE", "NM", "OK", "SD", "TX", "WY"}
+            intColumn += CInt(Cell(objDoc, "st_" & strState & "_2001Q3").Replace("$", ""))
+            intAll += CInt(Cell(objDoc, "total_row" & (Array.IndexOf(New String() {"CO", "IA", "KS", "MO", "MT", "ND", "NE", "NM", "OK", "SD", "TX", "WY"}, strState) + 2)).Replace("$", ""))
+        Next
+        AreEqual(intColumn, CInt(Cell(objDoc, "total_col4").Replace("$", "")))
+        AreEqual(intAll, CInt(Cell(objDoc, "total_col6").Replace("$", "")))
+    End Sub
+
+    Public Sub TestEmptyCellsStayEmptyWithoutNullToZero()
+        ' No seed order falls on 1/2/2001 in Missouri.
+        AreEqual("", Cell(Report("State", "1/2/2001", "Day", 1, "No"), "st_MO_1/2/2001"))
+        AreEqual("0", Cell(Report("State", "1/2/2001", "Day", 1, "Yes"), "st_MO_1/2/2001"))
+    End Sub
+
+End Module
