@@ -32,6 +32,7 @@ apps=(
   /OmegaWS:015_OmegaWS/src
   /ReportsWS:020_ReportsWS/src
   /ctreports:017_ctreports/src
+  /CTSchema:018_CTSchema/src
 )
 list=""
 for a in "${apps[@]}"; do list="$list,${a%%:*}:$root/${a#*:}"; done

@@ -99,11 +99,11 @@ Public Class frmCTReport
         xscCrosstabs = New XmlSchemaCollection
         With xscCrosstabs
             If blnTyped Then
-                .Add("http://miralix.ws/services/crosstabs/request", "http://localhost/CTSchema/CTReqTyped.xsd")
+                .Add("http://crosstab-samples.example/services/crosstabs/request", "http://localhost/CTSchema/CTReqTyped.xsd")
             Else
-                .Add("http://miralix.ws/services/crosstabs/request", "http://localhost/CTSchema/CTRequest1.xsd")
+                .Add("http://crosstab-samples.example/services/crosstabs/request", "http://localhost/CTSchema/CTRequest1.xsd")
             End If
-            .Add("http://miralix.ws/services/crosstabs/response", "http://localhost/CTSchema/CTResponse1.xsd")
+            .Add("http://crosstab-samples.example/services/crosstabs/response", "http://localhost/CTSchema/CTResponse1.xsd")
         End With
         If Trace.IsEnabled Then
             Trace.Write("End XSD schema caching")
@@ -235,7 +235,7 @@ Public Class frmCTReport
             End If
             ' Creat XML request stream
             With Me
-                .strXML = "<crosstab xmlns='http://miralix.ws/services/crosstabs/request' >" & strCrLf _
+                .strXML = "<crosstab xmlns='http://crosstab-samples.example/services/crosstabs/request' >" & strCrLf _
                             & "   <title>" & strTitle & "</title>" & strCrLf _
                             & "   <timeseries> " & strCrLf _
                             & "      <datatable>Orders</datatable>" & strCrLf _
@@ -294,14 +294,14 @@ Public Class frmCTReport
             Dim xmlser As New XmlSerializer(GetType(clsCT_Typed))
 
             ' Write the CT Request file
-            Dim writer As New StreamWriter("\VBWS10\CTSchema\CT_Typed.xml", False)
+            Dim writer As New StreamWriter(Path.Combine(Path.GetTempPath(), "CT_Typed.xml"), False)
             ' Writing to StreamWriter object
             xmlser.Serialize(writer, clsCT)
             ' Close the object stream
             writer.Close()
 
             ' Read the CT Request file
-            Dim reader As New System.IO.StreamReader("\VBWS10\CTSchema\CT_Typed.xml")
+            Dim reader As New System.IO.StreamReader(Path.Combine(Path.GetTempPath(), "CT_Typed.xml"))
             reader.Close()
         Else
             ' Untyped crosstab request handling
@@ -324,7 +324,7 @@ Public Class frmCTReport
             End If
             ' Create the XML request stream
             With Me
-                .strXML = "<crosstab xmlns='http://miralix.ws/services/crosstabs/request' >" & strCrLf _
+                .strXML = "<crosstab xmlns='http://crosstab-samples.example/services/crosstabs/request' >" & strCrLf _
                             & "   <title>" & strTitle & "</title>" & strCrLf _
                             & "   <timeseries> " & strCrLf _
                             & "      <datatable>Orders</datatable>" & strCrLf _
@@ -370,14 +370,14 @@ Public Class frmCTReport
             Dim xmlser As New XmlSerializer(GetType(clsCT_Untyped))
 
             ' Write the CT Request file - untyped
-            Dim writer As New StreamWriter("\VBWS10\CTSchema\CT_Untyped.xml", False)
+            Dim writer As New StreamWriter(Path.Combine(Path.GetTempPath(), "CT_Untyped.xml"), False)
             ' Writing to StreamWriter object
             xmlser.Serialize(writer, clsCT1u)
             ' Close the object stream
             writer.Close()
 
             ' Read the CT Request file - untyped
-            Dim reader As New System.IO.StreamReader("\VBWS10\CTSchema\CT_Untyped.xml")
+            Dim reader As New System.IO.StreamReader(Path.Combine(Path.GetTempPath(), "CT_Untyped.xml"))
             reader.Close()
         End If
 
