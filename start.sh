@@ -33,6 +33,7 @@ apps=(
   /ReportsWS:020_ReportsWS/src
   /ctreports:017_ctreports/src
   /CTSchema:018_CTSchema/src
+  /stubs:stubs/services
 )
 list=""
 for a in "${apps[@]}"; do list="$list,${a%%:*}:$root/${a#*:}"; done

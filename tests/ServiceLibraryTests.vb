@@ -1,0 +1,30 @@
+''' <summary>
+''' The web-service client libraries, each calling its service on the started program.
+''' </summary>
+Module ServiceLibraryTests
+
+    Public Sub TestRomanServiceConvertsBothWaysAndRejectsABadNumeral()
+        Dim objRoman As New InteropTest.DelphiRomanArabic.IRomanservice
+        objRoman.Url = "http://127.0.0.1/stubs/Roman.asmx"
+        AreEqual("MCMLXXXVII", objRoman.IntToRoman(1987))
+        AreEqual(1987, objRoman.RomanToInt("MCMLXXXVII"))
+        Try
+            objRoman.RomanToInt("IIII")
+            IsTrue(False, "IIII was accepted")
+        Catch ex As System.Web.Services.Protocols.SoapException
+            IsTrue(ex.Message.Contains("Invalid Roman numeral: IIII"), ex.Message)
+        End Try
+    End Sub
+
+    Public Sub TestDistributorRpcProxiesCheckStock()
+        AreEqual("Error: GarveVan doesn't recognize SKU NONE", New CalvaZa.ws.miralix.www2.GarveVan().CheckStock("(local)", "GarveVan", "u", "p", "NONE", False))
+        IsTrue(New CalvaZa.AlphaWSCom.AlphaDist().CheckStock("(local)", "AlphaDist", "u", "p", "DVDP-0005", True).Contains("<QuantityInStock>"), "006")
+        IsTrue(New CalvaZa.ws.miralix.www1.BetaDist().CheckStock("(local)", "BetaDist", "u", "p", "SPKF-0010", False).EndsWith(";InStock=50"), "008")
+    End Sub
+
+    Public Sub TestRemoteDocumentProxyChecksStock()
+        Dim strResult As String = New CalvaZaADO.AlphaWSADO.AlphaDist().CheckStock("MIRALIX-MS7", "AlphaDist", "u", "p", "SPKF-0010", False)
+        IsTrue(strResult.StartsWith("AlphaDist CheckStock for SKU=SPKF-0010;Category=SPKF;"), strResult)
+    End Sub
+
+End Module
