@@ -16,6 +16,23 @@ Module ServiceLibraryTests
         End Try
     End Sub
 
+    Public Sub TestTrafficProxiesReportEachHighway()
+        Dim objTraffic As New InteropTest.net.xmethods.www.CATrafficService
+        objTraffic.Url = "http://127.0.0.1/stubs/CATraffic.asmx"
+        AreEqual("Highway 80: Chains required from Kingvale to Truckee." & vbLf & "Highway 999: No information is available for this highway." & vbLf, objTraffic.getTraffic("80, 999"))
+        Dim objTraffic2 As New InteropTest.CaliforniaTraffic.CATrafficService
+        objTraffic2.Url = objTraffic.Url
+        IsTrue(objTraffic2.getTraffic("5").StartsWith("Highway 5: One lane closed"), "009")
+    End Sub
+
+    Public Sub TestChicagoTravelTimesFromLengthAndSpeed()
+        Dim objTimes As New InteropTest.net.velrovik.websphere.ChicagoTravelTimesService
+        objTimes.Url = "http://127.0.0.1/stubs/ChicagoTravelTimes.asmx"
+        AreEqual("Dan Ryan,Edens,Eisenhower,Kennedy,Stevenson", objTimes.GetThoroughfares())
+        AreEqual("Kennedy: 32 minutes for 17.6 miles" & vbLf, objTimes.GetTravelTimesByCriteria("kennedy"))
+        AreEqual(5, Split(objTimes.GetTravelTimes(), vbLf).Length - 1)
+    End Sub
+
     Public Sub TestDistributorRpcProxiesCheckStock()
         AreEqual("Error: GarveVan doesn't recognize SKU NONE", New CalvaZa.ws.miralix.www2.GarveVan().CheckStock("(local)", "GarveVan", "u", "p", "NONE", False))
         IsTrue(New CalvaZa.AlphaWSCom.AlphaDist().CheckStock("(local)", "AlphaDist", "u", "p", "DVDP-0005", True).Contains("<QuantityInStock>"), "006")
