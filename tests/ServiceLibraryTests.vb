@@ -33,6 +33,22 @@ Module ServiceLibraryTests
         AreEqual(5, Split(objTimes.GetTravelTimes(), vbLf).Length - 1)
     End Sub
 
+    Public Sub TestAirportWeatherAnswersByStationAndRejectsAnUnknownOne()
+        Dim objWeather As New InteropTest.com.capescience.www.AirportWeather
+        objWeather.Url = "http://127.0.0.1/stubs/AirportWeather.asmx"
+        AreEqual("27 F (-3 C)", objWeather.getTemperature("KORD"))
+        AreEqual("KORD 32012KT 4SM OVC M03/M07 A3021", objWeather.getOb("KORD"))
+        Dim objSummary As InteropTest.com.capescience.www.WeatherSummary = objWeather.getSummary("ksfo")
+        AreEqual("San Francisco International, CA", objSummary.location)
+        AreEqual("63%", objSummary.humidity)
+        Try
+            objWeather.getWind("XXXX")
+            IsTrue(False, "XXXX was answered")
+        Catch ex As System.Web.Services.Protocols.SoapException
+            IsTrue(ex.Message.Contains("No observation for station XXXX"), ex.Message)
+        End Try
+    End Sub
+
     Public Sub TestDistributorRpcProxiesCheckStock()
         AreEqual("Error: GarveVan doesn't recognize SKU NONE", New CalvaZa.ws.miralix.www2.GarveVan().CheckStock("(local)", "GarveVan", "u", "p", "NONE", False))
         IsTrue(New CalvaZa.AlphaWSCom.AlphaDist().CheckStock("(local)", "AlphaDist", "u", "p", "DVDP-0005", True).Contains("<QuantityInStock>"), "006")
