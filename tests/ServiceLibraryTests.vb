@@ -49,6 +49,16 @@ Module ServiceLibraryTests
         End Try
     End Sub
 
+    Public Sub TestSqlXmlTopProductsOfTheCategories()
+        Dim objAlpha As New SqlXml3.localhost.Alpha
+        objAlpha.Url = "http://127.0.0.1/stubs/SqlXmlAlpha.asmx"
+        Dim intCount As Integer
+        Dim objTable As System.Data.DataTable = CType(objAlpha.GetTop25("AMPL", Nothing, Nothing, Nothing, Nothing, Nothing, intCount)(0), System.Data.DataSet).Tables(0)
+        AreEqual(25, intCount)
+        AreEqual(CStr(Scalar("IXVERA_Prod", "SELECT SKU FROM Products WHERE SKU LIKE 'AMPL%' ORDER BY NetPrice DESC, ItemID")), CStr(objTable.Rows(0)("SKU")))
+        AreEqual(0, CType(objAlpha.GetTop10("NONE", Nothing, Nothing, Nothing, Nothing, Nothing, intCount)(0), System.Data.DataSet).Tables(0).Rows.Count)
+    End Sub
+
     Public Sub TestDistributorRpcProxiesCheckStock()
         AreEqual("Error: GarveVan doesn't recognize SKU NONE", New CalvaZa.ws.miralix.www2.GarveVan().CheckStock("(local)", "GarveVan", "u", "p", "NONE", False))
         IsTrue(New CalvaZa.AlphaWSCom.AlphaDist().CheckStock("(local)", "AlphaDist", "u", "p", "DVDP-0005", True).Contains("<QuantityInStock>"), "006")
