@@ -34,6 +34,7 @@ apps=(
   /ctreports:017_ctreports/src
   /CTSchema:018_CTSchema/src
   /stubs:stubs/services
+  /CROrdersCT:013_CROrdersCT/src
 )
 list=""
 for a in "${apps[@]}"; do list="$list,${a%%:*}:$root/${a#*:}"; done

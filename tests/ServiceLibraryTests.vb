@@ -59,6 +59,14 @@ Module ServiceLibraryTests
         AreEqual(0, CType(objAlpha.GetTop10("NONE", Nothing, Nothing, Nothing, Nothing, Nothing, intCount)(0), System.Data.DataSet).Tables(0).Rows.Count)
     End Sub
 
+    Public Sub TestOrdersReportServiceAnswersTheSeedsOrders()
+        Dim objData As System.Data.DataSet = CType(New CROrdersCT.CROrdersWS.OrdersCTService().Refresh(Nothing).Item, System.Data.DataSet)
+        Dim objFirst As System.Data.DataRow = objData.Tables(0).Rows(0)
+        AreEqual("CO", objFirst("State"))
+        AreEqual(CDec(Scalar("IXVERA_Cust", "SELECT ROUND(SUM(Quantity * UnitPrice), 0) FROM Customers INNER JOIN Orders ON Customers.CustID = Orders.CustID " & _
+            "INNER JOIN LineItems ON Orders.OrderID = LineItems.OrderID WHERE State = 'CO' AND OrderDate >= '2001-01-01' AND OrderDate < '2001-04-01'")), CDec(objFirst("Amount")))
+    End Sub
+
     Public Sub TestDistributorRpcProxiesCheckStock()
         AreEqual("Error: GarveVan doesn't recognize SKU NONE", New CalvaZa.ws.miralix.www2.GarveVan().CheckStock("(local)", "GarveVan", "u", "p", "NONE", False))
         IsTrue(New CalvaZa.AlphaWSCom.AlphaDist().CheckStock("(local)", "AlphaDist", "u", "p", "DVDP-0005", True).Contains("<QuantityInStock>"), "006")

@@ -23,6 +23,18 @@ Namespace CrystalDecisions.Web
         Public ReportSource As Object
         Public ReadOnly LogOnInfo As New List(Of CrystalDecisions.Shared.TableLogOnInfo) From {New CrystalDecisions.Shared.TableLogOnInfo}
 
+        ''' <summary>Renders each table of the data that the report web service's Refresh returns.</summary>
+        Protected Overrides Sub RenderContents(ByVal writer As HtmlTextWriter)
+            If ReportSource Is Nothing Then Return
+            Dim objData As System.Data.DataSet = TryCast(ReportSource.Refresh(Nothing).Item, System.Data.DataSet)
+            If objData Is Nothing Then Return
+            For Each dtbTable As System.Data.DataTable In objData.Tables
+                Dim grdTable As New GridView With {.DataSource = dtbTable, .Caption = dtbTable.TableName}
+                grdTable.DataBind()
+                grdTable.RenderControl(writer)
+            Next
+        End Sub
+
     End Class
 
 End Namespace
