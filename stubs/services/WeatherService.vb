@@ -1,9 +1,11 @@
 ' Airport weather service stand-in (not the outside service that 021's AirportWeather proxy was
 ' made for): the same SOAP RPC messages, answering from the latest observation that it holds for
-' a few airports, by their ICAO codes. Served at /stubs/AirportWeather.asmx.
+' a few airports, by their ICAO codes; getSummary answers with 021's own WeatherSummary type.
+' Served at /stubs/AirportWeather.asmx.
 Imports System.Web.Services
 Imports System.Web.Services.Protocols
 Imports System.Xml.Serialization
+Imports InteropTest.com.capescience.www
 
 <WebService(Namespace:="capeconnect:AirportWeather:com.capeclear.weatherstation.Station"), SoapRpcService(RoutingStyle:=SoapServiceRoutingStyle.RequestElement)> _
 Public Class AirportWeatherService
@@ -92,15 +94,4 @@ Public Class AirportWeatherService
         Return objSummary
     End Function
 
-End Class
-
-<SoapType("WeatherSummary", "http://www.capeclear.com/AirportWeather.xsd")> _
-Public Class WeatherSummary
-    Public location As String
-    Public wind As String
-    Public sky As String
-    Public temp As String
-    Public humidity As String
-    Public pressure As String
-    Public visibility As String
 End Class
