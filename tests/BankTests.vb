@@ -7,7 +7,7 @@ Imports System.Data.SqlClient
 Module BankTests
 
     ' Issuer, number, name, ZIP and expiry text of a customer's first card, as the forms read them.
-    Private Function CardOf(ByVal lngCustID As Integer) As String()
+    Friend Function CardOf(ByVal lngCustID As Integer) As String()
         Using cnn As New SqlConnection("Data Source=(local);Initial Catalog=IXVERA_Cust;UID=sa;PWD=")
             cnn.Open()
             Dim rdr As SqlDataReader = New SqlCommand("SELECT CardType, CardNumber, CardName, ZIPCode, ExpDate FROM CustCards INNER JOIN Customers " & _

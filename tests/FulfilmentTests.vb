@@ -4,22 +4,17 @@
 ''' </summary>
 Module FulfilmentTests
 
-    ' The first card of customer 1000000 as the forms read it from CustCards: number, issuer,
-    ' name, ZIP and the expiry date's text.
-    Private ReadOnly astrGoodCard() As String = {"6000000000000001", "DISC", "Ann Adams", "80200", CDate("2029-05-01").ToString()}
-
     Private Function VerifyOrHold(ByVal lngOrderID As Integer, ByVal astrCard() As String, ByVal curAmount As Decimal, ByVal blnHold As Boolean) As String
-        Return New OmegaBank.clsOmegaBank().VerifyOrHold("(local)", "NetUser", "pwd", 151203, lngOrderID, astrCard(1), _
-            astrCard(0), astrCard(2), astrCard(3), astrCard(4), curAmount, blnHold, False)
+        Return New OmegaBank.clsOmegaBank().VerifyOrHold("(local)", "NetUser", "pwd", 151203, lngOrderID, astrCard(0), _
+            astrCard(1), astrCard(2), astrCard(3), astrCard(4), curAmount, blnHold, False)
     End Function
 
     Public Sub TestVerifyCardGivesAVerifyCodeOrTheBanksDecline()
-        Dim strResult As String = VerifyOrHold(7001, astrGoodCard, 100D, False)
+        Dim strResult As String = VerifyOrHold(7001, CardOf(1000000), 100D, False)
         IsTrue(strResult.StartsWith("7001 Verify Code: ") And strResult.EndsWith("(12)"), strResult)
         ' Customer 1000007's cards are canceled.
-        Dim astrCanceled() As String = {"0", "MAST", "Hal Adams", "80207", CDate("2029-12-01").ToString()}
-        astrCanceled(0) = CStr(Scalar("IXVERA_Cust", "SELECT CardNumber FROM CustCards WHERE CustID = 1000007 AND CardID = 1"))
-        AreEqual("7001 Declined: MAST " & astrCanceled(0) & " is canceled (19)", VerifyOrHold(7001, astrCanceled, 100D, False))
+        Dim astrCanceled() As String = CardOf(1000007)
+        AreEqual("7001 Declined: " & astrCanceled(0) & " " & astrCanceled(1) & " is canceled (19)", VerifyOrHold(7001, astrCanceled, 100D, False))
     End Sub
 
     Public Sub TestCheckStockFindsHouseStockAndStopsAtAnUnknownSKU()
@@ -33,7 +28,7 @@ Module FulfilmentTests
     End Sub
 
     Public Sub TestIssueHoldsHoldsTheAmountAndCommitsHouseStock()
-        Dim strResult As String = VerifyOrHold(7002, astrGoodCard, 250D, True)
+        Dim strResult As String = VerifyOrHold(7002, CardOf(1000000), 250D, True)
         IsTrue(strResult.StartsWith("7002 Hold on $250.00 applied by TRID ") And strResult.EndsWith("(12)"), strResult)
         AreEqual(-250D, Scalar("OMB_Network", "SELECT Amount FROM Transactions WHERE TransactionTypeID = 31 AND Reference = 7002"))
         Dim astrItems(1, 3) As String
@@ -50,13 +45,14 @@ Module FulfilmentTests
         objAddOrder.AddLineItem("(local)", "CustUser", "pwd", lngOrderID, 2, 2, "DVDP-0005", 1, 234.99D, 0, 0, 0)
         ' Check Stock marks the outsourced item for its distributor, as CheckOrHoldStock does.
         Scalar("IXVERA_Cust", "UPDATE LineItems SET OrderFrom = 'BETA', StatusID = 22 WHERE ItemID = 2 AND OrderID = " & lngOrderID)
-        Dim strHold As String = VerifyOrHold(lngOrderID, astrGoodCard, 700D, True)
+        Dim astrCard() As String = CardOf(1000000)
+        Dim strHold As String = VerifyOrHold(lngOrderID, astrCard, 700D, True)
         Dim lngHoldID As Integer = CInt(Val(Mid(strHold, InStr(strHold, "TRID ") + 5)))
         CalvaZaObject("clsUpdateOrder").UpdateOrderStatus("(local)", "CustUser", "pwd", lngOrderID, 31, lngOrderID & " Committed", lngHoldID)
         Dim intStock As Integer = CInt(Scalar("BetaDist", "SELECT Quantity FROM Products WHERE SKU = 'DVDP-0005'"))
 
         Dim strResult As String = New CalvaZa.clsFulfillOrder().ShipItems("(local)", "CustUser", "pwd", "(local)", "ProdUser", "pwd", _
-            "(local)", "NetUser", "pwd", "", lngOrderID, astrGoodCard(0), False, False, False, False)
+            "(local)", "NetUser", "pwd", "", lngOrderID, astrCard(1), False, False, False, False)
         IsTrue(strResult.StartsWith("2 invoices  issued for $"), strResult)
         AreEqual(59, CInt(Scalar("IXVERA_Cust", "SELECT StatusID FROM Orders WHERE OrderID = " & lngOrderID)))
         AreEqual(2, CInt(Scalar("IXVERA_Cust", "SELECT COUNT(*) FROM Invoices WHERE OrderID = " & lngOrderID)))
