@@ -52,9 +52,10 @@ Module ReportsTests
             intRow += CInt(Cell(objDoc, "st_KS_" & strQuarter).Replace("$", ""))
         Next
         AreEqual(intRow, CInt(Cell(objDoc, "total_row4").Replace("$", "")))
-        For Each strState As String In New String() {"CO", "IA", "KS", "MO", "MT", "ND", "NE", "NM", "OK", "SD", "TX", "WY"}
-            intColumn += CInt(Cell(objDoc, "st_" & strState & "_2001Q3").Replace("$", ""))
-            intAll += CInt(Cell(objDoc, "total_row" & (Array.IndexOf(New String() {"CO", "IA", "KS", "MO", "MT", "ND", "NE", "NM", "OK", "SD", "TX", "WY"}, strState) + 2)).Replace("$", ""))
+        Dim astrStates() As String = {"CO", "IA", "KS", "MO", "MT", "ND", "NE", "NM", "OK", "SD", "TX", "WY"}
+        For i As Integer = 0 To astrStates.Length - 1
+            intColumn += CInt(Cell(objDoc, "st_" & astrStates(i) & "_2001Q3").Replace("$", ""))
+            intAll += CInt(Cell(objDoc, "total_row" & (i + 2)).Replace("$", ""))
         Next
         AreEqual(intColumn, CInt(Cell(objDoc, "total_col4").Replace("$", "")))
         AreEqual(intAll, CInt(Cell(objDoc, "total_col6").Replace("$", "")))
