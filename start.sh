@@ -17,7 +17,7 @@ mkdir -p $run
 # The remote hosts that the code names reach the SQL Server stand-in and the web services here.
 for h in remotedb.example MIRALIX-MS7 REPORTS-SRV7 bankserver.example www.ups.com www.miralix.example www.services.example \
   www.distservice.example www.services-host.example www.webservices.example www.bankservices.example \
-  www.crosstab-samples.example www.miralix.ws; do
+  www.crosstab-samples.example www.miralix.ws db.regsite.example www.regsite.example; do
   grep -q " $h\$" /etc/hosts || echo "127.0.0.1 $h" >> /etc/hosts
 done
 pgrep -f stubs/sqlserver/tds_server.py >/dev/null ||
@@ -35,6 +35,7 @@ apps=(
   /CTSchema:018_CTSchema/src
   /stubs:stubs/services
   /CROrdersCT:013_CROrdersCT/src
+  /cfr:016_cfr/src
 )
 list=""
 for a in "${apps[@]}"; do list="$list,${a%%:*}:$root/${a#*:}"; done
