@@ -17,7 +17,8 @@ mkdir -p $run
 # The remote hosts that the code names reach the SQL Server stand-in and the web services here.
 for h in remotedb.example MIRALIX-MS7 REPORTS-SRV7 bankserver.example www.ups.com www.miralix.example www.services.example \
   www.distservice.example www.services-host.example www.webservices.example www.bankservices.example \
-  www.crosstab-samples.example www.miralix.ws db.regsite.example www.regsite.example; do
+  www.crosstab-samples.example www.miralix.ws db.regsite.example www.regsite.example \
+  www.crosstab-reports.example; do
   grep -q " $h\$" /etc/hosts || echo "127.0.0.1 $h" >> /etc/hosts
 done
 pgrep -f stubs/sqlserver/tds_server.py >/dev/null ||
@@ -40,6 +41,13 @@ apps=(
 list=""
 for a in "${apps[@]}"; do list="$list,${a%%:*}:$root/${a#*:}"; done
 nohup fastcgi-mono-server4 /socket=tcp:127.0.0.1:9000 /applications="${list#,}" > $run/fastcgi.log 2>&1 &
+# A self-signed certificate for the https remote host, trusted by Mono for this user only.
+if [ ! -f $run/tls.crt ]; then
+  openssl req -x509 -newkey rsa:2048 -nodes -days 3650 -subj /CN=www.crosstab-reports.example \
+    -addext subjectAltName=DNS:www.crosstab-reports.example -keyout $run/tls.key -out $run/tls.crt 2>/dev/null
+  # twice: when an older certificate of the same name is trusted, the first pass drops both
+  cert-sync --quiet --user $run/tls.crt && cert-sync --quiet --user $run/tls.crt
+fi
 sed "s#@RUN@#$run#g" stubs/web/nginx.conf > $run/nginx.conf
 nginx -c $run/nginx.conf
 echo "serving on http://127.0.0.1/ (logs in $run)"

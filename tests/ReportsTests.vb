@@ -6,20 +6,25 @@ Imports System.Xml
 ''' </summary>
 Module ReportsTests
 
+    ' A request as the clients write it, one element a line (typed requests take ISO dates and times).
+    Private Function RequestDoc(ByVal strRowsBy As String, ByVal strStart As String, ByVal strStartTime As String, ByVal strInterval As String, _
+                                ByVal intCols As Integer, ByVal strNullToZero As String) As String
+        Return "<crosstab xmlns='http://crosstab-samples.example/services/crosstabs/request' >" & vbCrLf & _
+            "<title>Test</title>" & vbCrLf & "<timeseries>" & vbCrLf & "<datatable>Orders</datatable>" & vbCrLf & _
+            "<rowsby>" & strRowsBy & "</rowsby>" & vbCrLf & "<startdate>" & strStart & "</startdate>" & vbCrLf & _
+            "<starttime>" & strStartTime & "</starttime>" & vbCrLf & "<interval>" & strInterval & "</interval>" & vbCrLf & _
+            "<datacolumns>" & intCols & "</datacolumns>" & vbCrLf & "<count>false</count>" & vbCrLf & "<avgvalue>false</avgvalue>" & vbCrLf & _
+            "<rowtotals>true</rowtotals>" & vbCrLf & "<coltotals>true</coltotals>" & vbCrLf & "<nulltozero>" & strNullToZero & "</nulltozero>" & vbCrLf & _
+            "<format>XML</format>" & vbCrLf & "</timeseries>" & vbCrLf & "</crosstab>"
+    End Function
+
     Private Function Report(ByVal strRowsBy As String, ByVal strStart As String, ByVal strInterval As String, ByVal intCols As Integer, _
                             Optional ByVal strNullToZero As String = "Yes") As XmlDocument
         Dim objWS As New CT_Harness.ReportsWS.ReportsWS
         objWS.AuthenticateValue = New CT_Harness.ReportsWS.Authenticate
         objWS.AuthenticateValue.ServerName = "(local)"
-        Dim strRequest As String = "<crosstab xmlns='http://crosstab-samples.example/services/crosstabs/request' >" & vbCrLf & _
-            "<title>Test</title>" & vbCrLf & "<timeseries>" & vbCrLf & "<datatable>Orders</datatable>" & vbCrLf & _
-            "<rowsby>" & strRowsBy & "</rowsby>" & vbCrLf & "<startdate>" & strStart & "</startdate>" & vbCrLf & _
-            "<starttime>00:00:00AM</starttime>" & vbCrLf & "<interval>" & strInterval & "</interval>" & vbCrLf & _
-            "<datacolumns>" & intCols & "</datacolumns>" & vbCrLf & "<count>false</count>" & vbCrLf & "<avgvalue>false</avgvalue>" & vbCrLf & _
-            "<rowtotals>true</rowtotals>" & vbCrLf & "<coltotals>true</coltotals>" & vbCrLf & "<nulltozero>" & strNullToZero & "</nulltozero>" & vbCrLf & _
-            "<format>XML</format>" & vbCrLf & "</timeseries>" & vbCrLf & "</crosstab>"
         Dim objDoc As New XmlDocument
-        objDoc.LoadXml(objWS.TimeSeriesReport(strRequest))
+        objDoc.LoadXml(objWS.TimeSeriesReport(RequestDoc(strRowsBy, strStart, "00:00:00AM", strInterval, intCols, strNullToZero)))
         Return objDoc
     End Function
 
@@ -65,6 +70,17 @@ Module ReportsTests
         ' No seed order falls on 1/2/2001 in Missouri.
         AreEqual("", Cell(Report("State", "1/2/2001", "Day", 1, "No"), "st_MO_1/2/2001"))
         AreEqual("0", Cell(Report("State", "1/2/2001", "Day", 1, "Yes"), "st_MO_1/2/2001"))
+    End Sub
+
+    ' 018's remote proxy (https on the remote host): the typed request is checked against CTReqTyped.xsd first.
+    Public Sub TestValidatedReportAnswersOnlyRequestsThatPassTheTypedSchema()
+        Dim objWS As New CTSchema.RemReports.ReportsWS
+        objWS.AuthenticateValue = New CTSchema.RemReports.Authenticate
+        objWS.AuthenticateValue.ServerName = "MIRALIX-MS7"
+        Dim objDoc As New XmlDocument
+        objDoc.LoadXml(objWS.TimeSeriesValidated(RequestDoc("State", "2001-01-01", "00:00:00", "Quarter", 4, "true")))
+        AreEqual(Amount("State = 'IA'", "2001-04-01", "2001-07-01"), Cell(objDoc, "st_IA_2001Q2"))
+        AreEqual("", objWS.TimeSeriesValidated(RequestDoc("State", "1/1/2001", "00:00:00", "Quarter", 4, "true")))
     End Sub
 
 End Module

@@ -129,10 +129,8 @@ Public Class ReportsWS
             System.Diagnostics.Trace.Write("Start validate request message")
             objStrReq = New StringReader(RequestDoc)
             objXMLReq = New XmlTextReader(objStrReq)
-            objXMLReq.XmlResolver = Nothing
             With (New XmlValidatingReader(objXMLReq))
                 blnValid = True
-                .XmlResolver = Nothing
                 With .Schemas
                     .Add(xscCrosstabs)
                 End With
