@@ -25,10 +25,10 @@ Friend Module CFRData
         Return tblItems
     End Function
 
-    ' An XHTML page: the path from ti0 down to strID as links, then the body's elements.
-    Public Function XhtmlPage(ByVal strConnect As String, ByVal strID As String, ByVal strTitle As String, ByVal xBody As Object) As String
+    ' An XHTML page: the path from ti0 down to strParent (the shown item's parent, DBNull for none) as links,
+    ' then the body's elements.
+    Public Function XhtmlPage(ByVal strConnect As String, ByVal strParent As Object, ByVal strTitle As String, ByVal xBody As Object) As String
         Dim xPath As New XElement("p")
-        Dim strParent As Object = Items(strConnect, "SELECT ParentID FROM CFRItems WHERE ItemID = @P0", strID).Rows(0)(0)
         While Not IsDBNull(strParent)
             Dim rowParent As DataRow = Items(strConnect, "SELECT ItemID, ParentID, Heading FROM CFRItems WHERE ItemID = @P0", strParent).Rows(0)
             xPath.AddFirst(<a href=<%= "opentoc.aspx?TocID=" & rowParent("ItemID") %>><%= rowParent("Heading") %></a>, " > ")
@@ -59,14 +59,14 @@ Public Class CFRTocWS
     ' The table of contents strTocID (ti0 for all titles): its heading and the entries under it.
     <WebMethod(), SoapDocumentMethod(Binding:="CFRTocSoapPort")> _
     Public Function GetTocById(ByVal strConnect As String, ByVal strTitleID As String, ByVal strFormat As String, ByVal strTocID As String) As String
-        Dim tblToc As DataTable = Items(strConnect, "SELECT ItemID, ItemLevel, Heading FROM CFRItems WHERE ItemID = @P0 AND ItemLevel < 7", strTocID)
+        Dim tblToc As DataTable = Items(strConnect, "SELECT ItemID, ParentID, ItemLevel, Heading FROM CFRItems WHERE ItemID = @P0 AND ItemLevel < 7", strTocID)
         If tblToc.Rows.Count = 0 Then Return "ERROR: Table of contents missing for " & strTocID
         Dim tblEntries As DataTable = Items(strConnect, "SELECT ItemID, ItemLevel, Heading FROM CFRItems WHERE ParentID = @P0 ORDER BY Seq", strTocID)
         Dim strHeading As String = tblToc.Rows(0)("Heading")
         If strFormat = "XML" Then
             Return (<toc id=<%= strTocID %> level=<%= tblToc.Rows(0)("ItemLevel") %>><heading><%= strHeading %></heading><%= ItemList(tblEntries) %></toc>).ToString()
         End If
-        Return XhtmlPage(strConnect, strTocID, strHeading, {<h1><%= strHeading %></h1>, ItemLinks(tblEntries)})
+        Return XhtmlPage(strConnect, tblToc.Rows(0)("ParentID"), strHeading, {<h1><%= strHeading %></h1>, ItemLinks(tblEntries)})
     End Function
 End Class
 
@@ -77,13 +77,13 @@ Public Class CFRSectWS
     ' The section strSectID: its heading and text.
     <WebMethod(), SoapDocumentMethod(Binding:="CFRSectSoapPort")> _
     Public Function GetSectById(ByVal strConnect As String, ByVal strFormat As String, ByVal strSectID As String) As String
-        Dim tblSect As DataTable = Items(strConnect, "SELECT Heading, Body FROM CFRItems WHERE ItemID = @P0 AND ItemLevel = 7", strSectID)
+        Dim tblSect As DataTable = Items(strConnect, "SELECT ParentID, Heading, Body FROM CFRItems WHERE ItemID = @P0 AND ItemLevel = 7", strSectID)
         If tblSect.Rows.Count = 0 Then Return "ERROR: Section missing: " & strSectID
         Dim strHeading As String = tblSect.Rows(0)("Heading")
         If strFormat = "XML" Then
             Return (<section id=<%= strSectID %>><heading><%= strHeading %></heading><text><%= tblSect.Rows(0)("Body") %></text></section>).ToString()
         End If
-        Return XhtmlPage(strConnect, strSectID, strHeading, {<h1><%= strHeading %></h1>, <p><%= tblSect.Rows(0)("Body") %></p>})
+        Return XhtmlPage(strConnect, tblSect.Rows(0)("ParentID"), strHeading, {<h1><%= strHeading %></h1>, <p><%= tblSect.Rows(0)("Body") %></p>})
     End Function
 End Class
 
@@ -106,7 +106,7 @@ Public Class CFRSearchWS
             Return (<results term=<%= strSearch %> hits=<%= tblHits.Rows.Count %>><%= ItemList(tblHits) %></results>).ToString()
         End If
         Dim lngSearched As Integer = If(intMinLevel < 7, lngTOCItems, 0) + If(intMaxLevel = 7, lngSectItems, 0)
-        Return XhtmlPage(strConnect, "ti0", "Search results", {<h1>Search results</h1>, _
+        Return XhtmlPage(strConnect, DBNull.Value, "Search results", {<h1>Search results</h1>, _
             <p><%= tblHits.Rows.Count %> entries of <%= lngSearched %> searched hold "<%= strSearch %>"</p>, ItemLinks(tblHits)})
     End Function
 End Class
