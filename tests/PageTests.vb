@@ -27,9 +27,10 @@ Module PageTests
             For Each strButton As String In New String() {"cmdNewOrder", "cmdVerifyCard", "cmdCheckStock", "cmdIssueHolds", "cmdShipOrder"}
                 If Not objPage.Click(strButton) Then Exit For
             Next
-            Dim strAction As String = objPage.Fields()("txtAction")
+            Dim colFields As System.Collections.Specialized.NameValueCollection = objPage.Fields()
+            Dim strAction As String = colFields("txtAction")
             IsTrue(strAction Like "*card charged (order complete)*" OrElse strAction Like "*(suspend order)" OrElse _
-                (strAction Like "Send cancel e-mail to customer; # line items deleted." AndAlso objPage.Fields()("txtVerifyStatus") Like "*Declined*"), strAction)
+                (strAction Like "Send cancel e-mail to customer; # line items deleted." AndAlso colFields("txtVerifyStatus") Like "*Declined*"), strAction)
         Next
     End Sub
 

@@ -32,10 +32,15 @@ Module ReportsTests
         Return objDoc.SelectSingleNode("//*[@id='" & strId & "']").InnerText
     End Function
 
-    ' The seed's orders summed as the report sums them, from @Start up to but not including @End.
-    Private Function Amount(ByVal strJoinWhere As String, ByVal strStart As String, ByVal strEnd As String) As String
-        Dim objSum As Object = Scalar("IXVERA_Cust", "SELECT ROUND(SUM(Quantity * UnitPrice), 0) FROM Customers INNER JOIN Orders ON Customers.CustID = Orders.CustID " & _
+    ' The seed's orders summed as the reports sum them (rounded), from strStart up to but not including strEnd.
+    Friend Function SeedSum(ByVal strJoinWhere As String, ByVal strStart As String, ByVal strEnd As String) As Object
+        Return Scalar("IXVERA_Cust", "SELECT ROUND(SUM(Quantity * UnitPrice), 0) FROM Customers INNER JOIN Orders ON Customers.CustID = Orders.CustID " & _
             "INNER JOIN LineItems ON Orders.OrderID = LineItems.OrderID WHERE " & strJoinWhere & " AND OrderDate >= '" & strStart & "' AND OrderDate < '" & strEnd & "'")
+    End Function
+
+    ' SeedSum as the crosstab shows it.
+    Private Function Amount(ByVal strJoinWhere As String, ByVal strStart As String, ByVal strEnd As String) As String
+        Dim objSum As Object = SeedSum(strJoinWhere, strStart, strEnd)
         Return If(IsDBNull(objSum), "0", Format(CDec(objSum), "#,##0"))
     End Function
 

@@ -63,8 +63,7 @@ Module ServiceLibraryTests
         Dim objData As System.Data.DataSet = CType(New CROrdersCT.CROrdersWS.OrdersCTService().Refresh(Nothing).Item, System.Data.DataSet)
         Dim objFirst As System.Data.DataRow = objData.Tables(0).Rows(0)
         AreEqual("CO", objFirst("State"))
-        AreEqual(CDec(Scalar("IXVERA_Cust", "SELECT ROUND(SUM(Quantity * UnitPrice), 0) FROM Customers INNER JOIN Orders ON Customers.CustID = Orders.CustID " & _
-            "INNER JOIN LineItems ON Orders.OrderID = LineItems.OrderID WHERE State = 'CO' AND OrderDate >= '2001-01-01' AND OrderDate < '2001-04-01'")), CDec(objFirst("Amount")))
+        AreEqual(CDec(SeedSum("State = 'CO'", "2001-01-01", "2001-04-01")), CDec(objFirst("Amount")))
     End Sub
 
     Public Sub TestDistributorRpcProxiesCheckStock()
