@@ -29,6 +29,10 @@ Module OrderDataTests
     Public Sub TestCheckStockReadsTheDistributorsDatabase()
         Dim strResult As String = New GarveVan.clsGarveVan().CheckStock("(local)", "AlphaDist", "sa", "", "DVDP-0005", True)
         IsTrue(strResult.Contains("<QuantityInStock>50</QuantityInStock>"), strResult)
+        ' A description with an ampersand stays well-formed XML.
+        Scalar("AlphaDist", "UPDATE Products SET Description = 'Tape & CD' WHERE SKU = 'DVDP-0005'")
+        strResult = New GarveVan.clsGarveVan().CheckStock("(local)", "AlphaDist", "sa", "", "DVDP-0005", True)
+        AreEqual("Tape & CD", New System.Xml.XPath.XPathDocument(New IO.StringReader(strResult)).CreateNavigator().SelectSingleNode("//Description").Value)
         strResult = New GarveVan.clsGarveVan().CheckStock("(local)", "BetaDist", "sa", "", "NONE-0000", False)
         AreEqual("Error: BetaDist doesn't recognize SKU NONE-0000", strResult)
     End Sub

@@ -58,7 +58,7 @@ Public Function CheckStock(ByVal strServer As String, ByVal strDatabase As Strin
         
             strXMLresponse = "<" & strDatabase & "Inventory>" & vbCrLf
             For cntrItem = 0 To 4
-                strXMLresponse &= "   <" & strFields(cntrItem) & ">" & vItems(cntrItem).ToString & "</" & strFields(cntrItem) & ">" & vbCrLf
+                strXMLresponse &= "   <" & strFields(cntrItem) & ">" & System.Security.SecurityElement.Escape(vItems(cntrItem).ToString) & "</" & strFields(cntrItem) & ">" & vbCrLf
             Next
             
             For cntrItem = 5 To 7
@@ -148,6 +148,7 @@ NextCntr:       strXMLresponse &= "</" & strFields(cntrItem) & ">" & vbCrLf
     End If
 
 CleanUp:
+    If Err.Number <> 0 Then CheckStock = "ERROR: " & Err.Description
     rs.Close()
     oCon.Close()
 
@@ -157,7 +158,7 @@ Public Function PlaceOrder(ByVal strServer As String, ByVal strDatabase As Strin
 
     Dim oCon As New SqlConnection, oDoc As New MSXML2.DOMDocument40
     Dim sConnection As String, sSQL As String, custPurchOrder As String, custOrderDate As String, vOrder(,) As String, nLines As Integer, cntrLine As Integer
-    Dim oCmd As SqlCommand, Response As String, rsQty As Short
+    Dim oCmd As SqlCommand, Response As String, rsQty As Short, oTrans As SqlTransaction
     Dim allItemsFilled As Boolean, cntrRecords As Integer, custLineNo As String, custInvoice As String, custPartialShipOK As String
     Dim arrOut As MSXML2.IXMLDOMNodeList, oNode As MSXML2.IXMLDOMNode, oNode2 As MSXML2.IXMLDOMNode, oResult As MSXML2.IXMLDOMNode
 
@@ -180,11 +181,12 @@ Public Function PlaceOrder(ByVal strServer As String, ByVal strDatabase As Strin
         PlaceOrder = "Error: Can't connect to " & strServer & " database."
         GoTo CleanUp
     End If
+    oTrans = oCon.BeginTransaction()
     
     'Test for received Invoice as well as order
     If InStr(strXML, "<CustomerInvoice>") > 0 Then
         custInvoice = "   " & Mid(strXML, InStr(strXML, "<CustomerInvoice>"))
-        custInvoice = Left(strXML, InStr(strXML, "</CustomerInvoice>") + 17)
+        custInvoice = Left(custInvoice, InStr(custInvoice, "</CustomerInvoice>") + 17)
         strXML = Trim(Left(strXML, InStr(strXML, "<CustomerInvoice>") - 1))
         strXML = strXML & "</PurchaseOrder>"
     End If
@@ -211,6 +213,7 @@ Public Function PlaceOrder(ByVal strServer As String, ByVal strDatabase As Strin
         custPartialShipOK = oNode.text
         arrOut = .getElementsByTagName("SKU")
         nLines = arrOut.length - 1
+        ReDim vOrder(nLines, 2)
         For cntrLine = 0 To nLines
             oNode = arrOut.item(cntrLine)
             vOrder(cntrLine, 0) = oNode.text
@@ -230,11 +233,12 @@ Public Function PlaceOrder(ByVal strServer As String, ByVal strDatabase As Strin
         oCmd = oCon.CreateCommand
 
         With oCmd
+            .Transaction = oTrans
             .CommandType = CommandType.Text
             .CommandText = sSQL
             .Parameters.AddWithValue("@SKU", vOrder(cntrLine, 0))
-            rsQty = .ExecuteScalar()
-            If rsQty = 0 Then
+            rsQty = If(.ExecuteScalar(), -1)
+            If rsQty = -1 Then
                 PlaceOrder = "Error: " & strServer & " has no record of SKU '" & vOrder(cntrLine, 0) & "'"
                 GoTo CleanUp
             Else
@@ -253,8 +257,13 @@ Public Function PlaceOrder(ByVal strServer As String, ByVal strDatabase As Strin
                 End If
             End If
         End With
+        If Err.Number <> 0 Then
+            PlaceOrder = "Error: " & Err.Description
+            GoTo CleanUp
+        End If
     Next
 
+    If allItemsFilled Or custPartialShipOK = "True" Then oTrans.Commit() Else oTrans.Rollback()
     oCon.Close()
 
     If blnXML Then
@@ -290,7 +299,7 @@ Public Function PlaceOrder(ByVal strServer As String, ByVal strDatabase As Strin
         oResult = oDoc.createElement("OrderStatus")
         If allItemsFilled Then
             oResult.text = "Shipment Complete (59)"
-        ElseIf custPartialShipOK = "True" And vOrder(cntrLine, 1) = "0" Then
+        ElseIf custPartialShipOK = "True" Then
             oResult.text = "Partial Shipment 1 (51)"
         Else
             oResult.text = "Canceled (88)"
@@ -307,6 +316,7 @@ Public Function PlaceOrder(ByVal strServer As String, ByVal strDatabase As Strin
             oNode2 = arrOut.item(0).firstChild
             oNode.insertBefore(oResult, oNode2)
             oResult = oDoc.createElement("InvoiceID")
+            Randomize()
             oResult.text = 1000000! + Int(100000! * Rnd)
             arrOut = oDoc.getElementsByTagName("Header")
             oNode = arrOut.item(0)
@@ -340,7 +350,7 @@ Public Function PlaceOrder(ByVal strServer As String, ByVal strDatabase As Strin
         If allItemsFilled Then
             Response = Response & ";Status=Complete"
         Else
-            If custPartialShipOK = "True" And vOrder(cntrLine, 1) = "0" Then
+            If custPartialShipOK = "True" Then
                 Response = Response & ";Status=PartialShipment"
             Else
                 Response = Response & ";Status=Canceled"
@@ -351,6 +361,7 @@ Public Function PlaceOrder(ByVal strServer As String, ByVal strDatabase As Strin
     End If
 
 CleanUp:
+    oTrans.Rollback()
     oCon.Close()
 
 End Function
