@@ -30,6 +30,10 @@ Module BankTests
     Public Sub TestBankDeclinesEachMismatchWithItsOwnCode()
         Dim astrCard() As String = CardOf(1000001)
         IsTrue(Verify(astrCard, 50D).EndsWith("(12)"), "good card")
+        ' The expiry date as the service documents it, MM-YY.
+        Dim astrMonthYear() As String = CType(astrCard.Clone(), String())
+        astrMonthYear(4) = Format(CDate(astrCard(4)), "MM-yy")
+        IsTrue(Verify(astrMonthYear, 50D).EndsWith("(12)"), "good card, MM-YY expiry")
         For Each objCase As String() In New String()() { _
             New String() {"0", "VISA", "8000 Declined: Issuer mismatch (18)"}, _
             New String() {"2", "Someone Else", "8000 Declined: Cardholder name mismatch (17)"}, _
@@ -58,6 +62,18 @@ Module BankTests
         Dim lngDebitID As Integer = CInt(Val(Mid(strDebit, InStr(strDebit, "TRID ") + 5)))
         AreEqual("8000 Error: Status of reference transaction is not Apply Hold (99)", _
             NewBank().ChargeOrCredit("(local)", "u", "p", 151203, 8000, astrCard(1), lngDebitID, 10D, True, False, True))
+        ' A released hold, another card's hold and more than the hold are not charged; a credit is credited.
+        AreEqual("Error: Related transaction " & lngHoldID & " not found.", _
+            NewBank().ChargeOrCredit("(local)", "u", "p", 151203, 8000, astrCard(1), lngHoldID, 10D, True, False, True))
+        strHold = Verify(astrCard, 100D, True)
+        lngHoldID = CInt(Val(Mid(strHold, InStr(strHold, "TRID ") + 5)))
+        AreEqual("Error: Related transaction " & lngHoldID & " not found.", _
+            NewBank().ChargeOrCredit("(local)", "u", "p", 151203, 8000, CardOf(1000001)(1), lngHoldID, 10D, True, False, True))
+        AreEqual("8000 Error: Charge exceeds hold amount (99)", _
+            NewBank().ChargeOrCredit("(local)", "u", "p", 151203, 8000, astrCard(1), lngHoldID, 120D, True, False, True))
+        strDebit = NewBank().ChargeOrCredit("(local)", "u", "p", 151203, 8000, astrCard(1), lngHoldID, 60D, True, True, True)
+        IsTrue(strDebit.StartsWith("8000 Credit $60.00 applied by TRID "), strDebit)
+        AreEqual(60D, Scalar("OMB_Network", "SELECT Amount FROM Transactions WHERE TransactionTypeID = 32 AND RelatedTransactionID = " & lngHoldID))
     End Sub
 
     Public Sub TestCardServiceHoldsWithItsCredentialsHeader()
@@ -69,6 +85,7 @@ Module BankTests
         IsTrue(strHold.StartsWith("8100 Hold on $40.00 applied by TRID "), strHold)
         Dim strDebit As String = objService.VerifyDebit("(local)", "u", "p", 151203, 8100, astrCard(1), CInt(Val(Mid(strHold, InStr(strHold, "TRID ") + 5))), 40D, True, False, True)
         IsTrue(strDebit.StartsWith("8100 Debit -$40.00 applied by TRID "), strDebit)
+        AreEqual(40D, Scalar("OMB_Network", "SELECT Amount FROM Transactions WHERE TransactionTypeID = 35 AND Reference = 8100"))
     End Sub
 
 End Module

@@ -115,7 +115,7 @@ Public Class OmegaBank
           strStatusMessage = lngRefNum & " Error: " & strIssuer & " Card number " & strCardNumber & " not found (0)."
           GoTo endSUB
         End If
-        dtExpDate = CDate(strExpDate)
+        dtExpDate = If(strExpDate Like "##-##", DateSerial(2000 + CInt(Right(strExpDate, 2)), CInt(Left(strExpDate, 2)), 1), CDate(strExpDate))
         curAvailable = .GetDecimal(5)
         If .GetBoolean(0) = True Then
           strStatusMessage = lngRefNum & " Declined: " & strIssuer & " " & strCardNumber & " is canceled (19)"
@@ -161,7 +161,7 @@ Public Class OmegaBank
         End If
         strStatusMessage = lngRefNum & " Verify Code: " & Int(1000 * Rnd) & "OMB" & Int(100000 * Rnd) & " (12)"
         'If verification only, then return the status message
-        If blnApplyHold = False Then
+        If blnApplyHold = False Or Err.Number <> 0 Then
           GoTo endSUB
         End If
 
@@ -192,6 +192,7 @@ Public Class OmegaBank
     End If
     
 endSUB:
+    If Err.Number <> 0 And objDBConnect.State = ConnectionState.Open Then strStatusMessage = lngRefNum & " Error: " & Err.Description & " (99)"
     objSQLData.Close()
     objDBConnect.Close()
     VerifyOrHold = strStatusMessage
@@ -247,8 +248,11 @@ endSUB:
           strStatusMessage = "Error: Merchant account " & lngMerchantID & " not found."
           GoTo endSUB
         End If
-        strSQL = "SELECT TransactionTypeID, Amount FROM Transactions WHERE TransactionID = " & lngRelTransactID
+        strSQL = "SELECT TransactionTypeID, Amount FROM Transactions WHERE TransactionID = " & lngRelTransactID & _
+                 " AND CardNumber = @CardNumber AND MerchantID = @MerchantID AND NOT EXISTS (SELECT * FROM Transactions r WHERE r.RelatedTransactionID = Transactions.TransactionID AND r.TransactionTypeID = 35)"
         .CommandText = strSQL
+        .Parameters.AddWithValue("@CardNumber", strCardNumber)
+        .Parameters.AddWithValue("@MerchantID", lngMerchantID)
         objSQLData = .ExecuteReader()
         
       End With
@@ -258,6 +262,10 @@ endSUB:
         If .Read() Then
           If .GetByte(0) = 31 Then
             'Release Hold transaction found; now build the insert values for the two transactions
+            If curTransactAmt > -.GetDecimal(1) Then
+              strStatusMessage = lngRefNum & " Error: Charge exceeds hold amount (99)"
+              GoTo endSUB
+            End If
             strNow = Now
             If blnReleaseHold = True Then
               strTransactionType = CInt(35)
@@ -278,6 +286,7 @@ endSUB:
         End If
         .Close()
       End With
+      If Err.Number <> 0 Then GoTo endSUB
 
       'All data validated, we can now insert the records
 
@@ -288,7 +297,6 @@ endSUB:
       strSQL = "INSERT Transactions(MerchantID, Reference, CardNumber, TransactionDate, TransactionTypeID, " & _
                "Amount, RelatedTransactionID) VALUES(" & lngMerchantID & ", " & lngRefNum & ", @CardNumber" & _
                ", '" & strNow & "', " & strTransactionType & ", " & lngTRAmt & ", " & lngRelTransactID & ")"
-      .Parameters.AddWithValue("@CardNumber", strCardNumber)
 
       'Make sure we use the same connection
       .Transaction = objTrans
@@ -300,13 +308,13 @@ endSUB:
         strStatusMessage = "Error: Unable to commit transaction " & lngRelTransactID & " not found."
       Else
         'Completed first insert, now set for the credit/debit transaction
-        curTransactAmt = -curTransactAmt
+        If Not blnCredit Then curTransactAmt = -curTransactAmt
         strSQL = "INSERT Transactions(MerchantID, Reference, CardNumber, TransactionDate, TransactionTypeID, " & _
                  "Amount, RelatedTransactionID) VALUES(" & lngMerchantID & ", " & lngRefNum & ", @CardNumber" & _
                  ", '" & strNow & "', 32" & ", " & curTransactAmt & ", " & lngRelTransactID & ")"
         .CommandText = strSQL
         intTrans = .ExecuteNonQuery
-        If intTrans = 1 Then
+        If intTrans = 1 And Err.Number = 0 Then
           objTrans.Commit()
         Else
           strStatusMessage = lngRefNum & " Error: Charge transaction didn't commit (99)"
@@ -320,7 +328,7 @@ endSUB:
         .CommandText = strSQL
         intTransactID = CInt(.ExecuteScalar)
         If intTransactID > 0 Then
-          strStatusMessage = lngRefNum & " Debit " & Format(curTransactAmt, "$#,##0.00") & _
+          strStatusMessage = lngRefNum & If(blnCredit, " Credit ", " Debit ") & Format(curTransactAmt, "$#,##0.00") & _
           " applied by TRID " & intTransactID & " (32)"
         Else
           strStatusMessage = lngRefNum & " Error: Unable to obtain Transaction ID (99)"
@@ -331,6 +339,7 @@ endSUB:
     End If
 
 endSUB:
+    If Err.Number <> 0 And objSQLConnect.State = ConnectionState.Open Then strStatusMessage = lngRefNum & " Error: " & Err.Description & " (99)"
     objSQLData.Close()
     objSQLConnect.Close()
     ChargeOrCredit = strStatusMessage

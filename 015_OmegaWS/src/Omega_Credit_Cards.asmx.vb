@@ -75,7 +75,7 @@ Public Class CardTransactionService
                     With rdr
                         If .Read Then
                             ' Assign variables from the data row
-                            dtExpDate = CDate(strExpDate)
+                            dtExpDate = If(strExpDate Like "##-##", DateSerial(2000 + CInt(Right(strExpDate, 2)), CInt(Left(strExpDate, 2)), 1), CDate(strExpDate))
 
                             curAvailBalance = .GetDecimal(5)
 
@@ -138,7 +138,7 @@ Public Class CardTransactionService
                             strErrMsg = lngRefNum & " Verify Code: " & CStr(Int(1000 * Rnd())) & "OMB" & CStr(Int(100000 * Rnd())) & " (12)"
 
                             ' Apply hold
-                            If blnApplyHold Then
+                            If blnApplyHold And Err.Number = 0 Then
                                 curTransactAmt = -curTransactAmt
                                 Dim strTransactDate As String = CStr(Now)
 
@@ -173,6 +173,7 @@ Public Class CardTransactionService
         End If
 
         ' Close the reader and the connection
+        If Err.Number <> 0 And cnnAuthorize.State = ConnectionState.Open Then strErrMsg = lngRefNum & " Error: " & Err.Description & " (99)"
         rdr.Close()
         cnnAuthorize.Close()
 
@@ -227,9 +228,12 @@ Public Class CardTransactionService
                 Else
 
                     ' Get hold amount
-                    strSQL = "SELECT TransactionTypeID, Amount FROM Transactions WHERE TransactionID = " & CStr(lngRelTransactID)
+                    strSQL = "SELECT TransactionTypeID, Amount FROM Transactions WHERE TransactionID = " & CStr(lngRelTransactID) & _
+                    " AND CardNumber = @CardNumber AND MerchantID = @MerchantID AND NOT EXISTS (SELECT * FROM Transactions r WHERE r.RelatedTransactionID = Transactions.TransactionID AND r.TransactionTypeID = 35)"
                     With cmd
                         .CommandText = strSQL
+                        .Parameters.AddWithValue("@CardNumber", strCardNumber)
+                        .Parameters.AddWithValue("@MerchantID", lngMerchantID)
                         rdr = .ExecuteReader
                     End With
                     With rdr
@@ -245,6 +249,7 @@ Public Class CardTransactionService
                                     CreditVoid = CStr(34)
                                     curAmount = curTransactAmt
                                 End If
+                                If curTransactAmt > -.GetDecimal(1) Then strErrMsg = lngRefNum & " Error: Charge exceeds hold amount (99)"
 
                             Else
                                 ' The reference transaction is not a hold
@@ -258,7 +263,7 @@ Public Class CardTransactionService
 
                     End With
 
-                    If Len(strErrMsg) = 0 Then
+                    If Len(strErrMsg) = 0 And Err.Number = 0 Then
                         rdr.Close()
 
                         ' Enable the transaction
@@ -267,9 +272,8 @@ Public Class CardTransactionService
 
                             strSQL = "INSERT Transactions(MerchantID, Reference, CardNumber, TransactionDate, TransactionTypeID, Amount, RelatedTransactionID) VALUES(" & _
                             CStr(lngMerchantID) & ", " & CStr(lngRefNum) & ", " & _
-                            "@CardNumber, '" & strTransDate & "', 34, " & _
+                            "@CardNumber, '" & strTransDate & "', " & CreditVoid & ", " & _
                             CStr(curAmount) & ", " & CStr(lngRelTransactID) & ")"
-                            .Parameters.AddWithValue("@CardNumber", strCardNumber)
                             .Transaction = trans
                             .CommandText = strSQL
                             intTotalRows = CInt(.ExecuteNonQuery)
@@ -281,8 +285,8 @@ Public Class CardTransactionService
                                 strErrMsg = "Error: Unable to commit transaction " & CStr(lngRelTransactID) & " not found."
                             Else
 
-                                ' Update amount to decrease 
-                                curTransactAmt = -curTransactAmt
+                                ' Update amount to decrease unless it is a credit
+                                If Not blnCredit Then curTransactAmt = -curTransactAmt
 
                                 strSQL = "INSERT Transactions(MerchantID, Reference, CardNumber, TransactionDate, TransactionTypeID, Amount, RelatedTransactionID) VALUES(" & _
                                 CStr(lngMerchantID) & ", " & CStr(lngRefNum) & ", " & _
@@ -291,7 +295,7 @@ Public Class CardTransactionService
                                 .CommandText = strSQL
                                 intTotalRows = CInt(.ExecuteNonQuery)
 
-                                If intTotalRows = 1 Then
+                                If intTotalRows = 1 And Err.Number = 0 Then
                                     ' Ok
                                     trans.Commit()
 
@@ -304,7 +308,7 @@ Public Class CardTransactionService
 
                                     If intDebitTransID > 0 Then
                                         ' Reference transaction 
-                                        strErrMsg = lngRefNum & " Debit " & Format(curTransactAmt, "$#,##0.00") & " applied by TRID " & CStr(intDebitTransID) & " (32)"
+                                        strErrMsg = lngRefNum & If(blnCredit, " Credit ", " Debit ") & Format(curTransactAmt, "$#,##0.00") & " applied by TRID " & CStr(intDebitTransID) & " (32)"
                                     Else
                                         strErrMsg = lngRefNum & " Error: Unable to obtain Transaction ID (99)"
                                     End If
@@ -321,6 +325,7 @@ Public Class CardTransactionService
             End With
         End If
 
+        If Err.Number <> 0 And cnnAuthorize.State = ConnectionState.Open Then strErrMsg = lngRefNum & " Error: " & Err.Description & " (99)"
         rdr.Close()
         cnnAuthorize.Close()
 
