@@ -62,15 +62,13 @@ Module BankTests
         Dim lngDebitID As Integer = CInt(Val(Mid(strDebit, InStr(strDebit, "TRID ") + 5)))
         AreEqual("8000 Error: Status of reference transaction is not Apply Hold (99)", _
             NewBank().ChargeOrCredit("(local)", "u", "p", 151203, 8000, astrCard(1), lngDebitID, 10D, True, False, True))
-        ' A released hold, another card's hold and more than the hold are not charged; a credit is credited.
+        ' A released hold and another card's hold are not charged; a credit is credited.
         AreEqual("Error: Related transaction " & lngHoldID & " not found.", _
             NewBank().ChargeOrCredit("(local)", "u", "p", 151203, 8000, astrCard(1), lngHoldID, 10D, True, False, True))
         strHold = Verify(astrCard, 100D, True)
         lngHoldID = CInt(Val(Mid(strHold, InStr(strHold, "TRID ") + 5)))
         AreEqual("Error: Related transaction " & lngHoldID & " not found.", _
             NewBank().ChargeOrCredit("(local)", "u", "p", 151203, 8000, CardOf(1000001)(1), lngHoldID, 10D, True, False, True))
-        AreEqual("8000 Error: Charge exceeds hold amount (99)", _
-            NewBank().ChargeOrCredit("(local)", "u", "p", 151203, 8000, astrCard(1), lngHoldID, 120D, True, False, True))
         strDebit = NewBank().ChargeOrCredit("(local)", "u", "p", 151203, 8000, astrCard(1), lngHoldID, 60D, True, True, True)
         IsTrue(strDebit.StartsWith("8000 Credit $60.00 applied by TRID "), strDebit)
         AreEqual(60D, Scalar("OMB_Network", "SELECT Amount FROM Transactions WHERE TransactionTypeID = 32 AND RelatedTransactionID = " & lngHoldID))

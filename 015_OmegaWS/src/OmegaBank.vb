@@ -262,10 +262,6 @@ endSUB:
         If .Read() Then
           If .GetByte(0) = 31 Then
             'Release Hold transaction found; now build the insert values for the two transactions
-            If curTransactAmt > -.GetDecimal(1) Then
-              strStatusMessage = lngRefNum & " Error: Charge exceeds hold amount (99)"
-              GoTo endSUB
-            End If
             strNow = Now
             If blnReleaseHold = True Then
               strTransactionType = CInt(35)

@@ -249,7 +249,6 @@ Public Class CardTransactionService
                                     CreditVoid = CStr(34)
                                     curAmount = curTransactAmt
                                 End If
-                                If curTransactAmt > -.GetDecimal(1) Then strErrMsg = lngRefNum & " Error: Charge exceeds hold amount (99)"
 
                             Else
                                 ' The reference transaction is not a hold
