@@ -24,6 +24,18 @@ Module OrderDataTests
         AreEqual(25D, objAddOrder.AddLineItem("(local)", "sa", "", lngOrderID, 1, 2, "AMPL-0001", 0, 12.5D, 0, 0, 0))
         AreEqual(1000002, Scalar("IXVERA_Cust", "SELECT CustID FROM Orders WHERE OrderID = " & lngOrderID))
         AreEqual("AMPL-0001", Scalar("IXVERA_Cust", "SELECT SKU FROM LineItems WHERE StatusID = 11 AND OrderID = " & lngOrderID))
+        ' Under a culture that writes dates day first and decimals with a comma.
+        Dim objCulture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            lngOrderID = objAddOrder.AddNewOrder("(local)", "sa", "", 1000002, #12/3/2026 10:00:00 AM#, #12/10/2026#, True, 1, 1, 11, False)
+            AreEqual(12.5D, objAddOrder.AddLineItem("(local)", "sa", "", lngOrderID, 1, 1, "AMPL-0001", 0, 12.5D, 0, 0, 0))
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = objCulture
+        End Try
+        AreEqual(#12/3/2026 10:00:00 AM#, Scalar("IXVERA_Cust", "SELECT OrderDate FROM Orders WHERE OrderID = " & lngOrderID))
+        AreEqual(#12/10/2026#, Scalar("IXVERA_Cust", "SELECT RequiredShipDate FROM Orders WHERE OrderID = " & lngOrderID))
+        AreEqual(12.5D, Scalar("IXVERA_Cust", "SELECT UnitPrice FROM LineItems WHERE OrderID = " & lngOrderID))
     End Sub
 
     Public Sub TestCheckStockReadsTheDistributorsDatabase()

@@ -361,7 +361,7 @@ Public Function PlaceOrder(ByVal strServer As String, ByVal strDatabase As Strin
     End If
 
 CleanUp:
-    oTrans.Rollback()
+    If Not oTrans Is Nothing AndAlso Not oTrans.Connection Is Nothing Then oTrans.Rollback()
     oCon.Close()
 
 End Function

@@ -61,13 +61,13 @@ Friend Class clsAddOrder
 			strSalesTax = "0"
 		End If
 		
-		strQuery = "INSERT Orders(CustID, OrderDate, RequiredShipDate, PartialShipOK, " & "CardID, ShipToID, ShipTypeID, SalesTaxApplies, StatusID) " & "VALUES(" & intCustID & ", '" & datOrderDate & "' , "
+		strQuery = "INSERT Orders(CustID, OrderDate, RequiredShipDate, PartialShipOK, " & "CardID, ShipToID, ShipTypeID, SalesTaxApplies, StatusID) " & "VALUES(" & intCustID & ", @OrderDate , "
 		
 		' Any required date in 1899 counts as "no date" and is stored as NULL.
 		If Year(datRequiredDate) = 1899 Then
 			strQuery = strQuery & "NULL"
 		Else
-			strQuery = strQuery & "'" & datRequiredDate & "'"
+			strQuery = strQuery & "@RequiredDate"
 		End If
 		
 		strQuery = strQuery & ", " & strPartialShip & ", " & bytCardID & ", " & bytShipToID & ", " & bytShipTypeID & ", " & strSalesTax & ", 11)"
@@ -76,6 +76,8 @@ Friend Class clsAddOrder
 		With cmd
 			.CommandText = strQuery
 			.CommandType = System.Data.CommandType.Text
+			.Parameters.AddWithValue("@OrderDate", datOrderDate)
+			.Parameters.AddWithValue("@RequiredDate", datRequiredDate)
 			If trnOrder Is Nothing = False Then
 				.Transaction = trnOrder
 			End If
@@ -149,8 +151,8 @@ Friend Class clsAddOrder
 		' There is no column list, so the values must follow the table's column order. The
 		' trailing 11, NULL and 0 fill the last three columns.
 		strInsert = "INSERT LineItems VALUES(" & lngOrderID & ", " & bytItemID & ", " & bytQuan & _
-		", @SKU, " & bytOutsourced & ", " & curUnitPrice & ", " & sngDiscount & ", " & _
-		curAllowance & ", " & bytAllowType & ", 11, NULL, 0)"
+		", @SKU, " & bytOutsourced & ", @UnitPrice, @Discount, " & _
+		"@Allowance, " & bytAllowType & ", 11, NULL, 0)"
 		
 		With cmd
 			.CommandText = strInsert
@@ -158,6 +160,9 @@ Friend Class clsAddOrder
 			' A parameter whose value is Nothing counts as not supplied and the command fails.
 			' Nothing therefore becomes an empty string.
 			.Parameters.AddWithValue("@SKU", If(strSKU, String.Empty))
+			.Parameters.AddWithValue("@UnitPrice", curUnitPrice)
+			.Parameters.AddWithValue("@Discount", sngDiscount)
+			.Parameters.AddWithValue("@Allowance", curAllowance)
 			If trnItem Is Nothing = False Then
 				'if a connection and transaction were passed over for use
 				.Transaction = trnItem

@@ -90,7 +90,7 @@ Public Class clsFulfillOrder
                         astrLineItems(i, 2) = "No"
                      End If
                      astrLineItems(i, 3) = rstItem(1).ToString()
-                     If blnCommit Then
+                     If blnCommit And astrLineItems(i, 2) = "Yes" Then
                         ' Commit the item
                         .Close()
                         strSKU = "UPDATE Products SET CommittedNow = " & _
@@ -267,6 +267,7 @@ Cleanup:
                      If Err.Number <> 0 And strSKUs(i, 1) <> "NONE" Then
                         strSKUs(i, 1) = "NONE"
                         strSKUs(i, 2) = "ERROR: " & Err.Description
+                        Err.Clear()
                      End If
                      'Close the DataReader
                      .Close()
@@ -356,10 +357,12 @@ Cleanup:
             Else
                strSKUs(i, 1) = "NONE"
                strSKUs(i, 2) = "Error: No distributor for BrandID " & strBrandID
+               GetDistInventory = "No"
             End If
          Else
             strSKUs(i, 1) = "NONE"
             strSKUs(i, 2) = "Error: No record for SKU " & strSKU
+            GetDistInventory = "No"
          End If
       Else
          ' Couldn't connect; treat it as out-of-stock.
@@ -405,7 +408,7 @@ Cleanup:
       '          rather than the remoting server at MiraLix-NET
       Dim curTotal As Decimal
       Dim lngRowsAffected, lngInvoiceID, lngCCTransID, lngPurchID As Integer
-      Dim bytI, bytPO, bytPOIndex, bytInvoice As Byte
+      Dim bytI, bytPO, bytPOIndex, bytInvoice, bytGroup As Byte
       Dim strCustProvider, strProvider, strMsg, strStatusBank, strStatusCode, strSQL As String
       Dim strDistID, strAttn, strInvoiceReturn, strError As String
       Dim strTransID, strFile, strResult, strTemp As String
@@ -589,31 +592,42 @@ Cleanup:
             End If
             ' Backordered items (40) add nothing to the subtotal, tax, freight or charge.
             If strStatusCode = "41" Or strStatusCode = "42" Then
+               ' The item's own group: the house group, its distributor's earlier group, or the
+               ' group just opened.
+               bytGroup = bytPO
+               If strStatusCode = "41" Then bytGroup = bytPOIndex
+               If strStatusCode = "42" AndAlso InStr(strTemp, rstProdOrder.Fields("OrderFrom").Value) > 0 Then _
+                  bytGroup = Val(Mid(strTemp, InStr(strTemp, rstProdOrder.Fields("OrderFrom").Value) + 5))
                ' Sum the order totals for this invoice.
-               aOrderSubtotal(bytPO) = aOrderSubtotal(bytPO) + CType(rstProdOrder.Fields("Quantity").Value, Short) * _
+               aOrderSubtotal(bytGroup) = aOrderSubtotal(bytGroup) + CType(rstProdOrder.Fields("Quantity").Value, Short) * _
                   CType(rstProdOrder.Fields("UnitPrice").Value, Decimal)
                ' Sum the order taxs, if any.
                If CType(rstCustOrder.Fields("SalesTaxApplies").Value, Boolean) Then
                   ' Tax is recomputed from the group's running subtotal rather than added per
                   ' item, at 6% rounded to cents. Example: a subtotal of 199.99 gives 12.00.
-                  aOrderTax(bytPO) = Math.Round(0.06D * aOrderSubtotal(bytPO), 2)
+                  aOrderTax(bytGroup) = Math.Round(0.06D * aOrderSubtotal(bytGroup), 2)
                Else
-                  aOrderTax(bytPO) = 0
+                  aOrderTax(bytGroup) = 0
                End If
                ' Sum the shipping charges.
-               aShipAmt(bytPO) = aShipAmt(bytPO) + GetItemFreight(rstCust.Fields("ZIPCode").Value, _
+               Dim curFreight As Decimal = GetItemFreight(rstCust.Fields("ZIPCode").Value, _
                   rstProd.Fields("ShipWeight").Value, blnGetUPSCharge)
+               If curFreight < 0 Then
+                  strError = "Couldn't get the UPS charge"
+                  GoTo Cleanup
+               End If
+               aShipAmt(bytGroup) = aShipAmt(bytGroup) + curFreight
                ' Assign the shipment type and a random tracking ID.
                Randomize()
                If CShort(rstProd.Fields("ShipWeight").Value) > 50 Then
                   ' This is a truck load shipment.
-                  aShipType(bytPO) = "33"
+                  aShipType(bytGroup) = "33"
                   ' CInt(10000000 * Rnd()) yields a value from 0 to 10,000,000.
-                  aTrackingID(bytPO) = aTrackingID(bytPO) & CInt(10000000 * Rnd()) & " "
+                  aTrackingID(bytGroup) = aTrackingID(bytGroup) & CInt(10000000 * Rnd()) & " "
                Else
                   ' A UPS service, get a random tracking ID.
-                  aShipType(bytPO) = "11"
-                  aTrackingID(bytPO) = aTrackingID(bytPO) & "1Z" & CInt(10000000 * Rnd()) & " "
+                  aShipType(bytGroup) = "11"
+                  aTrackingID(bytGroup) = aTrackingID(bytGroup) & "1Z" & CInt(10000000 * Rnd()) & " "
                End If
             End If
             If strStatusCode = "42" Then
@@ -715,6 +729,7 @@ Cleanup:
                         ' purchase order, so don't insert the record, and
                         ' add this item to backorder.
                         strSQL = "UPDATE LineItems SET StatusID = 99 "
+                        strStatusCode = "99"
                      Else
                         strSQL = "INSERT POLineItems VALUES(" & lngPurchID & _
                            ", " & bytI & ", " & rstProdOrder.Fields("Quantity").Value & _
@@ -731,6 +746,9 @@ Cleanup:
                      End If
                   End If
                End If
+
+               If strStatusCode = "99" Then cnnCust.Execute(strSQL & "WHERE OrderID = " & lngOrderID & _
+                  " AND ItemID = " & rstProdOrder.Fields("ItemID").Value)
 
                If Trace.IsEnabled Then
                   strMsg = "* End Issue Distributor Order to " & _
@@ -784,10 +802,10 @@ Cleanup:
 
       ' Parse the response.
       If InStr(UCase(strStatusBank), "ERROR") > 0 Then
-         ShipItems = strStatusBank
+         strError = strStatusBank
          GoTo Cleanup
       ElseIf Err.Number <> 0 Then
-         ShipItems = "ERROR: " & Err.Description
+         strError = "ERROR: " & Err.Description
          GoTo Cleanup
       Else
          If Trace.IsEnabled Then
@@ -943,6 +961,8 @@ Cleanup:
                   ' There is a purchase order, so build the invoice.
                   lngPurchID = aPurchID(bytInvoice, 1)
                   lngInvoiceID = aPurchID(bytInvoice, 2)
+                  ' The invoice lists the items of this purchase order's distributor.
+                  strDistID = cnnProd.Execute("SELECT DistID FROM PurchaseOrders WHERE PurchID = " & lngPurchID).Fields(0).Value
                   ' Get the invoice.
                   strSQL = "SELECT * FROM Invoices WHERE InvoiceID = " & lngInvoiceID
                   rstTemp = cnnCust.Execute(strSQL)
@@ -962,12 +982,15 @@ Cleanup:
                         ' Send the purchase order and check the result
                         strFile = SendPurchaseOrder(strProdServer, strProdUser, _
                            strProdPwd, lngPurchID, blnUseWS, blnUseMiraLix, blnUseADODB)
-                        If Len(strFile) < 100 Then
+                        If UCase(Left(strFile, 5)) = "ERROR" Then
                            ' Not a valid PO response
+                           strError = strFile
                         End If
                      Else
+                        strError = "Couldn't store the invoice of purchase order " & lngPurchID
                      End If
                   Else
+                     strError = strResult
                   End If
                End If
             Next bytInvoice
@@ -1139,11 +1162,11 @@ Cleanup:
             With rstCust
                ' Customer fields 1 and 2 are joined into Name, and fields 3 to 6 are copied under
                ' their own names, so the Customers column order must stay fixed.
-               strDoc = strDoc & Space(9) & "<Name>" & .Fields(1).Value & _
-                  " " & .Fields(2).Value & "</Name>" & vbCrLf
+               strDoc = strDoc & Space(9) & "<Name>" & System.Security.SecurityElement.Escape(.Fields(1).Value & _
+                  " " & .Fields(2).Value) & "</Name>" & vbCrLf
                For i = 3 To 6
                   strDoc = strDoc & Space(9) & "<" & .Fields(i).Name & ">" & _
-                     .Fields(i).Value & "</" & .Fields(i).Name & ">" & vbCrLf
+                     System.Security.SecurityElement.Escape(.Fields(i).Value & "") & "</" & .Fields(i).Name & ">" & vbCrLf
                Next
             End With
             strDoc = strDoc & Space(6) & "</BillingAddr>" & vbCrLf & _
@@ -1153,7 +1176,7 @@ Cleanup:
                ' element ShipX.
                For i = 2 To .Fields.Count - 1
                   strDoc = strDoc & Space(9) & "<Ship" & _
-                     .Fields(i).Name & ">" & .Fields(i).Value & _
+                     .Fields(i).Name & ">" & System.Security.SecurityElement.Escape(.Fields(i).Value & "") & _
                      "</Ship" & .Fields(i).Name & ">" & vbCrLf
                Next
             End With
@@ -1209,9 +1232,9 @@ Cleanup:
             ' Close the invoice unless an error occurred while serializing
             ' the line items.
             If InStr(strDoc, "Error:") = 0 Then
-               ' Field values are inserted unescaped. A bare "&" would stop the XML from parsing,
-               ' so it is written as "and".
-               strDoc = Replace(strDoc, "&", "and")
+               ' Only the customer's fields are escaped. Any other bare "&" would stop the XML from
+               ' parsing, so it is written as "and".
+               strDoc = System.Text.RegularExpressions.Regex.Replace(strDoc, "&(?!(amp|lt|gt|quot|apos);)", "and")
                strDoc = strDoc & Space(6) & "</LineItems> " & vbCrLf & _
                   "   </CustomerInvoice>"
             End If
@@ -1341,7 +1364,7 @@ Cleanup:
                            Else
                            End If
                         Else
-                           strMsg = strMsg & .Fields(bytI).Value
+                           strMsg = strMsg & System.Security.SecurityElement.Escape(.Fields(bytI).Value & "")
                         End If
                         strMsg = strMsg & "</" & .Fields(bytI).Name & _
                            ">" & vbCrLf
@@ -1372,7 +1395,7 @@ Cleanup:
                         ' POShipID, RequiredShipDate are added at the distributor's;
                         ' Add an "empty" attn field for portability to other formats
                         strMsg = strMsg & Space(6) & "<" & _
-                           .Fields(bytI).Name & ">" & .Fields(bytI).Value & _
+                           .Fields(bytI).Name & ">" & System.Security.SecurityElement.Escape(.Fields(bytI).Value & "") & _
                            "</" & .Fields(bytI).Name & ">" & vbCrLf
                         If bytI = 6 Then
                            strMsg = strMsg & Space(6) & "<ShipAttn></ShipAttn>" & vbCrLf
@@ -1425,7 +1448,7 @@ Cleanup:
       End If
 
       ' Send the purchase order and check the result
-      strMsg = Replace(strMsg, "&", "and")
+      strMsg = System.Text.RegularExpressions.Regex.Replace(strMsg, "&(?!(amp|lt|gt|quot|apos);)", "and")
       With doc
          .resolveExternals = False
          .loadXML(strMsg)
@@ -1459,7 +1482,7 @@ Cleanup:
             Else
                ' The MTS version doesn't use Web Services.
                If Err.Number = 0 Then
-                  strFile = strTemp
+                  strFile = strMsg
                Else
                   strFile = "ERROR: " & Err.Description
                End If

@@ -402,7 +402,7 @@ Public Class clsTestForm
             curOrderTotal = 1.05D * curItemsTotal
             'Add sales tax if applicable (Texas only at this time)
             If blnSalesTax Then
-                curOrderTotal = curOrderTotal / 1.05D * 1.06D
+                curOrderTotal = curOrderTotal + 0.06D * curItemsTotal
             End If
             curOrderTotal = Math.Round(curOrderTotal, 2)
             txtOrderTotal.Text = Format(curOrderTotal, "$#,##0.00")
@@ -416,7 +416,8 @@ Public Class clsTestForm
 leavecmdNewOrder_Click:
         'Clean up connections and command object
         connCust2.Close()
-        drProd.Close()
+        connCust.Close()
+        If Not drProd Is Nothing Then drProd.Close()
         connProd.Close()
         If Trace.IsEnabled Then _
             Trace.Write("End New Order " & txtOrderID.Text & _
@@ -536,6 +537,7 @@ leavecmdNewOrder_Click:
                 .Close()
             End If
         End With
+        connCust.Close()
         txtVerifyStatus.Text = strTransactMsg
         txtCardType.Text = strCardType
         txtCardNumber.Text = strCardNumber
@@ -765,7 +767,7 @@ leavecmdNewOrder_Click:
                 Else
                     If blnGetUPSCharge Then _
                         txtAction.Text = "Requires truck shipment ($.50/lb)"
-                    curShipCharge = curShipCharge + CDec(0.5 * fltTotalWt)
+                    curShipCharge = curShipCharge + CDec(0.5 * CSng(strLineItems(bytIndex, 3)) * CSng(strLineItems(bytIndex, 1)))
                 End If
             Next bytIndex
             txtFreight.Text = Format(curShipCharge, "$###0.00")
@@ -819,6 +821,7 @@ leavecmdNewOrder_Click:
                 "Item out of stock, request partial shipment")
         End If
 leaveCheckOrHoldStock:
+        connCust.Close()
         'Disable check stock button
         cmdCheckStock.Enabled = False
         FillGrids()

@@ -13,6 +13,9 @@ Friend Class clsUpdateOrder
         Dim adoCn As New SqlConnection, adoTx As SqlTransaction = Nothing, adoCmd As SqlCommand
         Dim lngRecords As Integer, strUpdateOrder As String, strConnect As String, strUpdateLineItems As String
 
+        ' Failures do not throw here. Each step is checked through Err.Number instead.
+        On Error Resume Next
+
         'Verify the strStatusMsg contains the correct OrderID
         If CInt(Val(strStatusMsg)) <> lngOrderID Then Return -4
 
