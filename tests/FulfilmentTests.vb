@@ -42,7 +42,7 @@ Module FulfilmentTests
     End Sub
 
     ''' <summary>An order of customer 1000000, held for curHold and committed as Issue Holds leaves it.
-    ''' Each line is "SKU Quantity Price DistID"; a house item has no DistID.</summary>
+    ''' Each line is "SKU Quantity Price DistID"; a house item has no DistID, and "-" marks an outsourced item no distributor has.</summary>
     Private Function HeldOrder(ByVal curHold As Decimal, ByRef lngHoldID As Integer, ByVal ParamArray astrLines() As String) As Integer
         Dim objAddOrder As Object = CalvaZaObject("clsAddOrder")
         Dim lngOrderID As Integer = objAddOrder.AddNewOrder("(local)", "CustUser", "pwd", 1000000, Now, Date.FromOADate(1), False, 1, 1, 11, False)
@@ -50,7 +50,7 @@ Module FulfilmentTests
             Dim astrLine() As String = (astrLines(i) & " ").Split(" "c)
             objAddOrder.AddLineItem("(local)", "CustUser", "pwd", lngOrderID, i + 1, CByte(astrLine(1)), astrLine(0), If(astrLine(3) = "", 0, 1), CDec(astrLine(2)), 0, 0, 0)
             ' Check Stock marks an outsourced item for its distributor, as CheckOrHoldStock does.
-            If astrLine(3) <> "" Then Scalar("IXVERA_Cust", "UPDATE LineItems SET OrderFrom = '" & astrLine(3) & "', StatusID = 22 WHERE ItemID = " & (i + 1) & " AND OrderID = " & lngOrderID)
+            If astrLine(3) <> "" And astrLine(3) <> "-" Then Scalar("IXVERA_Cust", "UPDATE LineItems SET OrderFrom = '" & astrLine(3) & "', StatusID = 22 WHERE ItemID = " & (i + 1) & " AND OrderID = " & lngOrderID)
         Next
         Dim strHold As String = VerifyOrHold(lngOrderID, CardOf(1000000), curHold, True)
         lngHoldID = CInt(Val(Mid(strHold, InStr(strHold, "TRID ") + 5)))
@@ -84,6 +84,11 @@ Module FulfilmentTests
         Scalar("BetaDist", "DELETE FROM Products WHERE SKU = 'SPKA-0020'")
         strResult = ShipItems(HeldOrder(300D, lngHoldID, "SPKA-0020 1 150 BETA"))
         IsTrue(strResult.StartsWith("Error: ") And strResult.Contains("has no record of SKU 'SPKA-0020'"), strResult)
+        ' An outsourced item that no distributor has is backordered, and the rest ships.
+        lngOrderID = HeldOrder(300D, lngHoldID, "CASD-0003 1 160.99", "SPKS-0035 1 99.99 -")
+        strResult = ShipItems(lngOrderID)
+        IsTrue(strResult.StartsWith("Invoice  issued for $") And strResult.EndsWith("card charged (partial shipment)"), strResult)
+        AreEqual(0, CInt(Scalar("IXVERA_Prod", "SELECT COUNT(*) FROM PurchaseOrders WHERE ReferenceID = " & lngOrderID)))
         AreEqual(CShort(-1), CalvaZaObject("clsUpdateOrder").UpdateOrderStatus("localhost,1", "CustUser", "pwd", lngOrderID, 59, lngOrderID & " Shipped", 0))
     End Sub
 

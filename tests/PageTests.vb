@@ -20,7 +20,7 @@ Module PageTests
         IsTrue(GetReport(New WebForm("http://127.0.0.1/CTSchema/frmCTReport.aspx")), "frmCTReport answers Get Report")
     End Sub
 
-    ' Each order runs until a step's button stays disabled; it ends invoiced, declined by the bank or suspended for stock.
+    ' Each order runs until a step's button stays disabled; it ends invoiced (whole or in part, when partial shipments are OK), declined by the bank or suspended for stock.
     Public Sub TestOrderTestFormRunsAnOrderToItsInvoiceOrItsReason()
         For intOrder As Integer = 1 To 3
             Dim objPage As New WebForm("http://127.0.0.1/GalviTra/testform.aspx")
@@ -29,7 +29,7 @@ Module PageTests
             Next
             Dim colFields As System.Collections.Specialized.NameValueCollection = objPage.Fields()
             Dim strAction As String = colFields("txtAction")
-            IsTrue(strAction Like "*card charged (order complete)*" OrElse strAction Like "*(suspend order)" OrElse _
+            IsTrue(strAction Like "*card charged (order complete)*" OrElse strAction Like "*card charged (partial shipment)*" OrElse strAction Like "*(suspend order)" OrElse _
                 (strAction Like "Send cancel e-mail to customer; # line items deleted." AndAlso colFields("txtVerifyStatus") Like "*Declined*"), strAction)
         Next
     End Sub

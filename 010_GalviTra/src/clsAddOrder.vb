@@ -71,7 +71,7 @@ Friend Class clsAddOrder
         '*** insert new line item
         strSQL = "INSERT LineItems VALUES(" & lngOrderID & ", " & bytItemID & ", " & bytQuan & _
             ", @SKU, " & bytOutsourced & ", " & _
-            curUnitPrice & ", " & sngDiscount & ", " & curAllowance & ", " & _
+            "@UnitPrice, @Discount, @Allowance, " & _
             bytAllowType & ", 11, NULL, 0)"
 
         With cmdItem
@@ -79,6 +79,9 @@ Friend Class clsAddOrder
             .CommandType = CommandType.Text
             ' A Nothing SKU is stored as an empty string rather than NULL.
             .Parameters.AddWithValue("@SKU", If(strSKU, ""))
+            .Parameters.AddWithValue("@UnitPrice", curUnitPrice)
+            .Parameters.AddWithValue("@Discount", sngDiscount)
+            .Parameters.AddWithValue("@Allowance", curAllowance)
             If Not trnItem Is Nothing Then .Transaction = trnItem
             intRows = .ExecuteNonQuery
         End With
@@ -156,17 +159,16 @@ Friend Class clsAddOrder
         If blnPartialShip = True Then strPartial = "1" Else strPartial = "0"
         If blnSalesTax = True Then strTax = "1" Else strTax = "0"
 
-        ' Dates go into the SQL text in the Date's default string form, so SQL Server must be able
-        ' to parse that format.
+        ' Dates go in as parameters, whatever this machine's date format.
         strSQL = "INSERT Orders(CustID, OrderDate, RequiredShipDate, PartialShipOK, CardID, ShipToID, ShipTypeID, " & _
-                "SalesTaxApplies, StatusID) VALUES(" & intCustID & ", '" & datOrderDate & "' , "
+                "SalesTaxApplies, StatusID) VALUES(" & intCustID & ", @OrderDate , "
 
         ' Any required date in year 1899, such as #12/30/1899#, stores NULL. A default Date (year
         ' 1) is written as a real date.
         If DateAndTime.Year(datRequiredDate) = 1899 Then
             strSQL = strSQL & "NULL"
         Else
-            strSQL = strSQL & "'" & datRequiredDate & "'"
+            strSQL = strSQL & "@RequiredDate"
         End If
 
         strSQL = strSQL & ", " & strPartial & ", " & bytCardID & ", " & bytShipToID & ", " & bytShipTypeID & ", " & strTax & ", 11)"
@@ -174,6 +176,8 @@ Friend Class clsAddOrder
         With cmdOrder
             .CommandText = strSQL
             .CommandType = CommandType.Text
+            .Parameters.AddWithValue("@OrderDate", datOrderDate)
+            .Parameters.AddWithValue("@RequiredDate", datRequiredDate)
             If Not trnOrder Is Nothing Then .Transaction = trnOrder
             intRows = .ExecuteNonQuery
         End With

@@ -29,6 +29,9 @@ Friend Class clsUpdateOrder
         Dim strConn As String
         Dim trnUpdate As SqlTransaction = Nothing
 
+        ' Failures do not throw here. Each step is checked through Err.Number instead.
+        On Error Resume Next
+
         ' strStatusMsg must start with the order ID followed by a space. Val reads that leading
         ' number, so "1234 Shipped" passes for order 1234 and is then cut to "Shipped". A mismatch
         ' returns -4 before any connection is made.

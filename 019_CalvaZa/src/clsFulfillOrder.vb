@@ -560,8 +560,8 @@ Cleanup:
                End With
             Else
                ' Update the item's status to not in stock.
-               If CBool(rstProdOrder.Fields("Outsourced").Value) Then
-                  ' Outsourced item; issue order for item.
+               If CBool(rstProdOrder.Fields("Outsourced").Value) And Len(rstProdOrder.Fields("OrderFrom").Value & "") > 0 Then
+                  ' Outsourced item that a distributor has in stock; issue order for item.
                   strSQL = "UPDATE LineItems SET StatusID = 42 "
                   strStatusCode = "42"
                   ' If not in the list of distributors, increment bytPO
