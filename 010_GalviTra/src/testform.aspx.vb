@@ -470,7 +470,7 @@ Public Class clsTestForm
             ' Display return values in web form
             txtItemsTotal.Text = CStr(curItemsTotal)
             curOrderTotal = 1.05D * curItemsTotal
-            If blnSalesTax Then curOrderTotal = (curOrderTotal / 1.05D) * 1.06D
+            If blnSalesTax Then curOrderTotal = curOrderTotal + 0.06D * curItemsTotal
             curOrderTotal = Math.Round(curOrderTotal, 2)
 
             txtOrderTotal.Text = Format(curOrderTotal, "$#,##0.00")
@@ -491,6 +491,7 @@ Public Class clsTestForm
 
 
 Exit_This_Sub:
+        cnCustConn.Close()
         cnCust2Conn.Close()
         If drProd IsNot Nothing Then drProd.Close()
         cnProdConn.Close()
@@ -616,6 +617,13 @@ Exit_This_Sub:
                 .Close()
             End If
 
+            ' A failed database or bank call changes nothing; the card can be verified again.
+            If Err.Number <> 0 Then
+                txtVerifyStatus.Text = lngOrderID & " Error: " & Err.Description
+                cmdVerifyCard.Enabled = True
+                GoTo Exit_Verify_Card
+            End If
+
             txtVerifyStatus.Text = strMessage
             txtCardType.Text = strCardType
             txtCardNumber.Text = strCardNumber
@@ -663,6 +671,8 @@ Exit_This_Sub:
             FillGrids()
             .Close()
         End With
+Exit_Verify_Card:
+        cnCust.Close()
 
         If Trace.IsEnabled Then
             strMessage = "End Verify Card - "
@@ -879,7 +889,7 @@ Exit_This_Sub:
                 Else
                     If blnGetUPSCharge Then txtAction.Text = "Requires truck shipment ($.50/lb)"
                     ' If weight too high, assign a freight rate
-                    curShipCharge = curShipCharge + CDec(0.5 * bytTotalWt)
+                    curShipCharge = curShipCharge + CDec(0.5 * CSng(strLineItemDetails(bytCtr, 3)) * CSng(strLineItemDetails(bytCtr, 1)))
                 End If
             Next
             txtFreight.Text = Format(curShipCharge, "$###0.00")
@@ -963,6 +973,7 @@ Exit_This_Sub:
         End If
 
 Exit_This_Sub:
+        cnCust.Close()
         'Disable this control - except in bulk mode, don't let them recheck stock 
         'once we are past this step
         cmdCheckStock.Enabled = False
@@ -1055,6 +1066,7 @@ Exit_This_Sub:
             End If
             intNewStatus = SuspendOrder(99, strMessage)
             strAction = strAction & "Credit card hold failed"
+            txtAction.Text = "Credit card hold failed (suspend order)"
         Else
             ' ******* Card approved *******
             ' Get the transaction ID and pass it to the check/commit stock sub procedure
@@ -1077,14 +1089,14 @@ Exit_This_Sub:
         ' Disable downstream controls
         cmdIssueHolds.Enabled = False
 
-        ' Enable downstream controls except when called in a loop
-        cmdShipOrder.Enabled = True
+        ' Enable downstream controls when the hold was applied
+        cmdShipOrder.Enabled = InStr(strMessage, " TRID ") > 0
 
         ' Display line items in the grid
         FillGrids()
 
         ' Prompt to ship order on screen (except in bulk mode)
-        If Not blnIsBulk Then
+        If Not blnIsBulk And cmdShipOrder.Enabled Then
             txtAction.Text = "Click Ship/Bill Order to ship item(s) and charge card"
         End If
 
