@@ -41,10 +41,10 @@ apps=(
 list=""
 for a in "${apps[@]}"; do list="$list,${a%%:*}:$root/${a#*:}"; done
 nohup fastcgi-mono-server4 /socket=tcp:127.0.0.1:9000 /applications="${list#,}" > $run/fastcgi.log 2>&1 &
-# A self-signed certificate for the https remote host, trusted by Mono for this user only.
+# A self-signed certificate for the https remote hosts, trusted by Mono for this user only.
 if [ ! -f $run/tls.crt ]; then
   openssl req -x509 -newkey rsa:2048 -nodes -days 3650 -subj /CN=www.crosstab-reports.example \
-    -addext subjectAltName=DNS:www.crosstab-reports.example -keyout $run/tls.key -out $run/tls.crt 2>/dev/null
+    -addext subjectAltName=DNS:www.crosstab-reports.example,DNS:www.miralix.ws -keyout $run/tls.key -out $run/tls.crt 2>/dev/null
   # twice: when an older certificate of the same name is trusted, the first pass drops both
   cert-sync --quiet --user $run/tls.crt && cert-sync --quiet --user $run/tls.crt
 fi

@@ -20,6 +20,21 @@ Module PageTests
         IsTrue(GetReport(New WebForm("http://127.0.0.1/CTSchema/frmCTReport.aspx")), "frmCTReport answers Get Report")
     End Sub
 
+    Public Sub TestReportPagesKeepWhatTheUserChose()
+        For Each strPage As String In New String() {"ctreports/webreport_vb.aspx", "ctreports/frmOrders1.aspx", "ctreports/frmOrders3.aspx", _
+                "ctreports/Report-States-Detail-Querystring.aspx", "CTSchema/frmCTReport.aspx"}
+            Dim objPage As New WebForm("http://127.0.0.1/" & strPage)
+            objPage.Click("cmdResponse", "txtUserID", "ReportUser")
+            AreEqual("ReportUser", objPage.Fields()("txtUserID"))
+            ' The week of Thursday 1/3/2002 starts on Sunday 12/30/2001.
+            If strPage.EndsWith("webreport_vb.aspx") Or strPage.EndsWith("frmCTReport.aspx") Then
+                objPage.Click("cmdResponse", "ddlInterval", "Weekly", "ddlMonth", "1", "ddlDay", "3", "ddlYear", "2002")
+                Dim colFields As System.Collections.Specialized.NameValueCollection = objPage.Fields()
+                AreEqual("12/30/2001", colFields("ddlMonth") & "/" & colFields("ddlDay") & "/" & colFields("ddlYear"))
+            End If
+        Next
+    End Sub
+
     ' Each order runs until a step's button stays disabled; it ends invoiced (whole or in part, when partial shipments are OK), declined by the bank or suspended for stock.
     Public Sub TestOrderTestFormRunsAnOrderToItsInvoiceOrItsReason()
         For intOrder As Integer = 1 To 3

@@ -51,12 +51,16 @@ Public Class WebForm
         Return colFields
     End Function
 
-    ' Clicks a button as a browser does and keeps the page that answers; False, with nothing sent, when the page shows it disabled.
-    Public Function Click(ByVal strButton As String) As Boolean
+    ' Clicks a button as a browser does, after typing the given field and value pairs, and keeps the page that answers;
+    ' False, with nothing sent, when the page shows it disabled.
+    Public Function Click(ByVal strButton As String, ByVal ParamArray astrTyped() As String) As Boolean
         Dim strTag As String = Regex.Match(strHtml, "<input[^>]*\sname=""" & strButton & """[^>]*>").Value
         If Attribute(strTag, "disabled") IsNot Nothing Then Return False
         Dim colFields As NameValueCollection = Fields()
         colFields(strButton) = Attribute(strTag, "value")
+        For i As Integer = 0 To astrTyped.Length - 2 Step 2
+            colFields(astrTyped(i)) = astrTyped(i + 1)
+        Next
         Using objClient As New WebClient
             strHtml = Text.Encoding.UTF8.GetString(objClient.UploadValues(strUrl, colFields))
         End Using

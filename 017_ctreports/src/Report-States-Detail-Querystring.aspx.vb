@@ -64,8 +64,10 @@ Public Class frmOrders2
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
-        txtUserID.Text = "CustUser"
-        txtPassword.Text = "YOUR_PASSWORD"
+        If Not IsPostBack Then
+            txtUserID.Text = "CustUser"
+            txtPassword.Text = "YOUR_PASSWORD"
+        End If
 
     End Sub
     Protected WithEvents ddlYear As System.Web.UI.WebControls.DropDownList

@@ -42,8 +42,10 @@ Dim blnStates As Boolean = True
 
 Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
-   txtUserID.Text = "CustUser"
-   txtPassword.Text = "<db-password>"
+   If Not IsPostBack Then
+      txtUserID.Text = "CustUser"
+      txtPassword.Text = "<db-password>"
+   End If
 End Sub
 
 Private Sub ddlInterval_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ddlInterval.SelectedIndexChanged

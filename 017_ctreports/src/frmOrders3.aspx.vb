@@ -58,8 +58,10 @@ Public Class frmOrders3
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         'Put user code to initialize the page here
-        txtUserID.Text = "CustUser"
-        txtPassword.Text = "YOUR_PASSWORD"
+        If Not IsPostBack Then
+            txtUserID.Text = "CustUser"
+            txtPassword.Text = "YOUR_PASSWORD"
+        End If
     End Sub
 
     Private Sub cmdResponse_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdResponse.Click

@@ -62,8 +62,10 @@ Public Class frmCTReport
     End Sub
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        txtUserID.Text = "CustUser"
-        txtPassword.Text = "<password>"
+        If Not IsPostBack Then
+            txtUserID.Text = "CustUser"
+            txtPassword.Text = "<password>"
+        End If
     End Sub
 
     ''' <summary>
@@ -151,6 +153,8 @@ Public Class frmCTReport
                     ' Month and day dropdown indexes are the value minus one.
                     ddlMonth.SelectedIndex = datTest.Month - 1
                     ddlDay.SelectedIndex = datTest.Day - 1
+                    ' The step back may cross into the year before, e.g. Thursday 1/3/2002 to 12/30/2001.
+                    ddlYear.SelectedIndex = datTest.Year - 2000
                 End If
             End If
         End If

@@ -108,8 +108,10 @@ Public Class frmCTReport
         If Trace.IsEnabled Then
             Trace.Write("End XSD schema caching")
         End If
-        txtUserID.Text = "CustUser"     ' Should be from Web.config
-        txtPassword.Text = "<password>"
+        If Not IsPostBack Then
+            txtUserID.Text = "CustUser"     ' Should be from Web.config
+            txtPassword.Text = "<password>"
+        End If
         timDelay.Start()
         ' A "True" left in txtTimedOut by the previous post shows the timeout message once and is
         ' then cleared.
@@ -195,6 +197,8 @@ Public Class frmCTReport
                     ' 11. It also relies on the day list holding day N at index N - 1.
                     ddlMonth.SelectedIndex = dtTemp.Month - 1
                     ddlDay.SelectedIndex = dtTemp.Day - 1
+                    ' The step back may cross into the year before, e.g. Thursday 1/3/2002 to 12/30/2001.
+                    ddlYear.SelectedIndex = dtTemp.Year - 2000
                 End If
             End If
         End If
@@ -475,6 +479,11 @@ Public Class frmCTReport
         lblError.Visible = True
         tblReport.Visible = False
         blnValid = False
+    End Sub
+
+    ' The timer started at each load is released with the page.
+    Private Sub Page_Unload(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Unload
+        timDelay.Dispose()
     End Sub
 
     ' Time out web service response reader

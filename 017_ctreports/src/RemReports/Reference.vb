@@ -20,7 +20,7 @@ Namespace RemReports
         
         Public Sub New()
             MyBase.New
-            Me.Url = "http://www.miralix.ws/reportsws/reportsws.asmx"
+            Me.Url = "https://www.miralix.ws/reportsws/reportsws.asmx"
         End Sub
         
         <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://crosstab-samples.example/services/crosstabs/TimeSeriesReport", RequestNamespace:="http://crosstab-samples.example/services/crosstabs/", ResponseNamespace:="http://crosstab-samples.example/services/crosstabs/", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped),  _
