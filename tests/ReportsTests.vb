@@ -86,6 +86,9 @@ Module ReportsTests
         objDoc.LoadXml(objWS.TimeSeriesValidated(RequestDoc("State", "2001-01-01", "00:00:00", "Quarter", 4, "true")))
         AreEqual(Amount("State = 'IA'", "2001-04-01", "2001-07-01"), Cell(objDoc, "st_IA_2001Q2"))
         AreEqual("", objWS.TimeSeriesValidated(RequestDoc("State", "1/1/2001", "00:00:00", "Quarter", 4, "true")))
+        ' A request that is not well-formed, or whose elements are out of order, gets no report either.
+        AreEqual("", objWS.TimeSeriesValidated(RequestDoc("State", "2001-01-01", "00:00:00", "Quarter", 4, "true").Replace("</title>", "")))
+        AreEqual("", objWS.TimeSeriesReport(RequestDoc("State", "1/1/2001", "00:00:00AM", "Quarter", 4, "true").Replace("<title>Test</title>", "")))
     End Sub
 
 End Module

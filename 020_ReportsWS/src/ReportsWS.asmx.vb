@@ -184,9 +184,11 @@ Public Class ReportsWS
                 End If
             End With
         Catch
+            ' A request that doesn't parse gets no report, as one that fails the schema.
+            Return ""
         Finally
-            objStrReq.Close()
-            objXMLReq.Close()
+            If Not objStrReq Is Nothing Then objStrReq.Close()
+            If Not objXMLReq Is Nothing Then objXMLReq.Close()
         End Try
 
         ' Write the T-SQL query and response header array from request parameters
@@ -334,9 +336,11 @@ Public Class ReportsWS
                 End If
             End With
         Catch
+            ' A request that doesn't parse gets no report, as one that fails the schema.
+            Return ""
         Finally
-            objStrReq.Close()
-            objXMLReq.Close()
+            If Not objStrReq Is Nothing Then objStrReq.Close()
+            If Not objXMLReq Is Nothing Then objXMLReq.Close()
         End Try
 
         ' Write the T-SQL query and response header array from request parameters
@@ -527,6 +531,7 @@ Public Class ReportsWS
             .Parameters.AddWithValue("@StartDate", strStartDate & " " & strStartTime)
         End With
 
+        Try
         objReader = objCmd.ExecuteReader
 
         ' Read data from the SqlDataReader object
@@ -556,9 +561,11 @@ Public Class ReportsWS
             Loop
         End With
 
-        ' Close the objects
-        objReader.Close()
-        objConWS.Close()
+        Finally
+            ' Close the objects
+            If Not objReader Is Nothing Then objReader.Close()
+            objConWS.Close()
+        End Try
 
         System.Diagnostics.Trace.Write("Begin row/column totals")
         For i = 1 To UBound(strHeaderRow, 1) - 1
@@ -593,7 +600,7 @@ Public Class ReportsWS
         For i = 0 To UBound(strHeaderRow, 1)
             If i = UBound(strHeaderRow, 1) And blnColTotals = False Then Exit For
             If i = 0 Then ' Column headers
-                strXML &= "   <title>" & strTitle & "</title>" & strCrLf
+                strXML &= "   <title>" & System.Security.SecurityElement.Escape(strTitle) & "</title>" & strCrLf
                 strXML &= "   <header>" & strCrLf & Space(6) & "<hdrcols>" & strCrLf
                 For j = 0 To UBound(strHeaderRow, 2)
                     If j = UBound(strHeaderRow, 2) And blnRowTotals = False Then Exit For
