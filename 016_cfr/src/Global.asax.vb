@@ -32,7 +32,8 @@ Public Class [Global]
         ' Fires when the application is started
         Application.Lock()
         
-        Application("strConnect") = "Provider=SQLOLEDB;Data Source=db.regsite.example;Initial Catalog=CFRSQL;UID=CFRUser;PWD=<password>"
+        ' The connection string, with its login, is a setting of Web.config.
+        Application("strConnect") = System.Web.Configuration.WebConfigurationManager.AppSettings("strConnect")
         Application("strCFRURL") = "http://www.regsite.example/cfr/"
         Application("lngTOCItems") = 8660
         Application("lngSectItems") = 181447

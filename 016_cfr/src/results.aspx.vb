@@ -57,7 +57,7 @@ Public Class Results
         End If
         strTitleID = Request.QueryString("Title")
         strTitleID = Replace(strTitleID, "%AO", "")
-        strTitleID = Left(strTitleID, InStr(strTitleID, " ") - 1)
+        strTitleID = Left(strTitleID, InStr(strTitleID & " ", " ") - 1)
         If strTitleID = "All" Then
             strTitleID = ""
         End If
