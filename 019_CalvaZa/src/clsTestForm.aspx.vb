@@ -538,6 +538,12 @@ leavecmdNewOrder_Click:
             End If
         End With
         connCust.Close()
+        ' A failed database or bank call changes nothing; the card can be verified again.
+        If Err.Number <> 0 Then
+            txtVerifyStatus.Text = lngOrderID & " Error: " & Err.Description
+            cmdVerifyCard.Enabled = True
+            Exit Sub
+        End If
         txtVerifyStatus.Text = strTransactMsg
         txtCardType.Text = strCardType
         txtCardNumber.Text = strCardNumber
