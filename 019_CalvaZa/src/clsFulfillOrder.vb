@@ -779,6 +779,8 @@ Cleanup:
       End If
 
       ' Get the transaction ID and charge the OmegaBank credit card account.
+      ' Only an error of the charge call itself counts below.
+      Err.Clear()
       If blnUseWS Then
          If blnUseMiraLix Then
             ' Use the MiraLix Consumer Electronics Web Service
