@@ -42,7 +42,7 @@ list=""
 for a in "${apps[@]}"; do list="$list,${a%%:*}:$root/${a#*:}"; done
 nohup fastcgi-mono-server4 /socket=tcp:127.0.0.1:9000 /applications="${list#,}" > $run/fastcgi.log 2>&1 &
 # A self-signed certificate for the https remote hosts, trusted by Mono for this user only.
-if [ ! -f $run/tls.crt ]; then
+if ! openssl x509 -in $run/tls.crt -noout -ext subjectAltName 2>/dev/null | grep -q www.miralix.ws; then
   openssl req -x509 -newkey rsa:2048 -nodes -days 3650 -subj /CN=www.crosstab-reports.example \
     -addext subjectAltName=DNS:www.crosstab-reports.example,DNS:www.miralix.ws -keyout $run/tls.key -out $run/tls.crt 2>/dev/null
   # twice: when an older certificate of the same name is trusted, the first pass drops both
