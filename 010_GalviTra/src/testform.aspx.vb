@@ -737,7 +737,6 @@ Exit_Verify_Card:
         Dim intUpdateStatus As Integer
         Dim drCust As SqlClient.SqlDataReader = Nothing
         Dim objDummyFulfill As New clsFulfillOrder
-        Dim bytTotalWt As Single
         Dim blnPastLimit As Boolean
         Dim strZipCode1 As String
         Dim strUpsResponse As String
@@ -809,7 +808,6 @@ Exit_Verify_Card:
         txtFreight.Text = "0"
         blnInStock = True
         blnPastLimit = False
-        bytTotalWt = 0
 
         For bytCtr = 0 To UBound(strLineItemDetails, 1) - 1
             Select Case strLineItemDetails(bytCtr, 2)
@@ -849,11 +847,6 @@ Exit_Verify_Card:
             If CSng(strLineItemDetails(bytCtr, 3)) > 50 Then
                 blnPastLimit = True
             End If
-
-            ' Accumulate total weight
-            bytTotalWt = bytTotalWt + _
-                CSng(strLineItemDetails(bytCtr, 3)) * _
-                CSng(strLineItemDetails(bytCtr, 1))
         Next
 
         blnPartShipOK = chkPartialShipmentsOK.Checked

@@ -635,7 +635,6 @@ leavecmdNewOrder_Click:
         Dim drCust As SqlDataReader = Nothing
         Dim cmdCust As SqlCommand
         Dim shtOrderStatusID As Short
-        Dim fltItemWt As Single
         Dim intNoRowsAffected As Integer
         Dim blnInStock As Boolean
         Dim blnTruckShip As Boolean
@@ -643,7 +642,6 @@ leavecmdNewOrder_Click:
         Dim objUpdateOrder As New clsUpdateOrder
         Dim objShipCost As New clsShipCost
         Dim objFulfillOrder As New clsFulfillOrder
-        Dim fltTotalWt As Single
 
         ReDim strLineItems(5, 3) 'Initialize array for BulkInsert op
         lngOrderID = CInt(txtOrderID.Text)
@@ -697,7 +695,6 @@ leavecmdNewOrder_Click:
         txtFreight.Text = "0"
         blnInStock = True
         blnTruckShip = False
-        fltTotalWt = 0
         For bytIndex = 0 To UBound(strLineItems, 1) - 1
             strActionMsg = strLineItems(bytIndex, 2)
             Select Case strActionMsg
@@ -734,10 +731,6 @@ leavecmdNewOrder_Click:
                 'Yes: Trigger LTL shipment (prorated here)
                 blnTruckShip = True
             End If
-            'Calculate total weight of the order items
-            fltItemWt = CSng(strLineItems(bytIndex, 3)) * _
-                CSng(strLineItems(bytIndex, 1))
-            fltTotalWt = CSng(fltTotalWt + fltItemWt)
         Next bytIndex
         'Set OK for partial shipment flag from default.aspx ASP.NET page
         'UPS charges for outsourced and nonoutsourced items in a mixed order
