@@ -248,8 +248,6 @@ Public Function PlaceOrder(ByVal strServer As String, ByVal strDatabase As Strin
                     .CommandText = sSQL
                     .Parameters.AddWithValue("@Qty", CShort(vOrder(cntrLine, 1)))
                     cntrRecords = .ExecuteNonQuery()
-                    If cntrRecords = 0 Then
-                    End If
                 Else
                     'Quantity ordered is greater than available: modify customer request
                     vOrder(cntrLine, 1) = "0"
