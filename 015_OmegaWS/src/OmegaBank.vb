@@ -59,16 +59,14 @@ Public Class OmegaBank
                                 ByVal blnApplyHold As Boolean, _
                                ByVal blnUseWS As Boolean) As String
                                                      
-    Dim strSQL, strSQL1, strStatusMessage As String                           'SQL Strings
+    Dim strSQL, strStatusMessage As String                           'SQL Strings
     Dim strConnection As String                               'SQL Connection String
     Dim strServerName, strUserName, strPassword, strNow As String       'SQL Connection Parameters
     Dim intMerchantID, intRowCount, intTransactID As Integer
     Dim dtExpDate As Date
     Dim curAvailable As Decimal
-    Dim varReturnValue As Object                'Return value from ExecuteScalar()
     Dim objDBCommand As SqlCommand
     Dim objDBConnect As New SqlConnection
-    Dim objDBCommand1, objDBCommand2 As SqlCommand
     Dim objSQLData As SqlDataReader = Nothing
     
     On Error Resume Next
@@ -215,7 +213,7 @@ endSUB:
 
     Dim strConnection, strSQL, strServerName As String
     Dim strUserName, strPassWord, strStatusMessage, strNow, strTransactionType As String
-    Dim lngTRAmt As Decimal
+    Dim curTRAmt As Decimal
     Dim intRowCount, intTrans, intTransactID As Integer
     Dim objDBCommand As SqlCommand
     Dim objSQLConnect As New SqlConnection
@@ -264,13 +262,13 @@ endSUB:
             'Release Hold transaction found; now build the insert values for the two transactions
             strNow = Now
             If blnReleaseHold = True Then
-              strTransactionType = CInt(35)
+              strTransactionType = "35"
               'Release transaction amount has to be same as original hold amount
-              lngTRAmt = -.GetDecimal(1)
+              curTRAmt = -.GetDecimal(1)
             Else
-              strTransactionType = CInt(34)
+              strTransactionType = "34"
               'Do a partial release of the hold
-              lngTRAmt = curTransactAmt
+              curTRAmt = curTransactAmt
             End If
           Else
             strStatusMessage = lngRefNum & " Error: Status of reference transaction is not Apply Hold (99)"
@@ -292,7 +290,7 @@ endSUB:
       'First Insert the release hold transaction
       strSQL = "INSERT Transactions(MerchantID, Reference, CardNumber, TransactionDate, TransactionTypeID, " & _
                "Amount, RelatedTransactionID) VALUES(" & lngMerchantID & ", " & lngRefNum & ", @CardNumber" & _
-               ", '" & strNow & "', " & strTransactionType & ", " & lngTRAmt & ", " & lngRelTransactID & ")"
+               ", '" & strNow & "', " & strTransactionType & ", " & curTRAmt & ", " & lngRelTransactID & ")"
 
       'Make sure we use the same connection
       .Transaction = objTrans

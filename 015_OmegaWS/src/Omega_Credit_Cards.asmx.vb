@@ -22,19 +22,19 @@ Public Class CardTransactionService
     <WebMethod(), SoapHeader("Credentials")> _
     Public Function VerifyCredit(ByVal lngRefNum As Integer, ByVal strIssuer As String, ByVal strCardNumber As String, ByVal strCardName As String, ByVal strZipCode As String, ByVal strExpDate As String, ByVal curTransactAmt As Decimal, ByVal blnApplyHold As Boolean, ByVal blnUseWS As Boolean) As String
 
-        ' Creates an absence of money transaction and applies holds for the amount if requested
+        ' Verifies the card's available credit and applies a hold for the amount if requested
 
         Dim cnnAuthorize As New SqlConnection
         Dim cmd As SqlCommand
         Dim dtExpDate As Date
         Dim curAvailBalance As Decimal
         Dim rdr As SqlDataReader = Nothing
-        Dim strSQL, strErrMsg As String
+        Dim strSQL, strStatusMessage As String
         Dim intTotalRows, intAuthTransID As Integer
 
         On Error Resume Next
 
-        ' Return configuration data
+        ' The merchant's network login comes in the SOAP header
         Dim strMerchServer As String = Me.Credentials.ServerName
         Dim strMerchUser As String = Me.Credentials.UserName
         Dim strMerchPwd As String = Me.Credentials.Password
@@ -51,7 +51,7 @@ Public Class CardTransactionService
 
         If Err.Number <> 0 Then
             ' Failed to connect to merchant database
-            strErrMsg = "ERROR: " & Err.Description & " (" & CStr(Err.Number) & ")"
+            strStatusMessage = "ERROR: " & Err.Description & " (" & CStr(Err.Number) & ")"
         Else
 
             ' Verify merchant
@@ -61,7 +61,7 @@ Public Class CardTransactionService
                 .CommandType = CommandType.Text
                 .CommandText = strSQL
                 If CInt(.ExecuteScalar) = 0 Then
-                    strErrMsg = "Error: Merchant account " & lngMerchantID & " not found."
+                    strStatusMessage = "Error: Merchant account " & lngMerchantID & " not found."
                 Else
 
                     ' Read account
@@ -84,41 +84,41 @@ Public Class CardTransactionService
                             ' Account cancelation
                             Dim blnCanceled As Boolean = .GetBoolean(0)
                             If blnCanceled = True Then
-                                strErrMsg = lngRefNum & " Declined: " & strIssuer & " " & strCardNumber & " is canceled (19)"
+                                strStatusMessage = lngRefNum & " Declined: " & strIssuer & " " & strCardNumber & " is canceled (19)"
 
                             ElseIf .GetString(1) <> strIssuer Then
                                 ' Issuer
-                                strErrMsg = lngRefNum & " Declined: Issuer mismatch (18)"
+                                strStatusMessage = lngRefNum & " Declined: Issuer mismatch (18)"
 
                             ElseIf .GetString(2) <> strCardName Then
                                 ' Cardholder name
-                                strErrMsg = lngRefNum & " Declined: Cardholder name mismatch (17)"
+                                strStatusMessage = lngRefNum & " Declined: Cardholder name mismatch (17)"
 
                             ElseIf .GetString(3) <> strZipCode Then
                                 ' Cardholder ZIP Code
-                                strErrMsg = lngRefNum & " Declined: Cardholder ZIP Code mismatch (16)"
+                                strStatusMessage = lngRefNum & " Declined: Cardholder ZIP Code mismatch (16)"
 
                             ElseIf .GetDateTime(4) <> dtExpDate Then
                                 ' Cardholder expiration date
-                                strErrMsg = lngRefNum & " Declined: Expiration date mismatch (15)"
+                                strStatusMessage = lngRefNum & " Declined: Expiration date mismatch (15)"
 
                             ElseIf DateDiff(DateInterval.Day, Today, dtExpDate) < 1 Then
-                                ' Validate the 99-card's expiration date
-                                strErrMsg = lngRefNum & " Declined: Card expired " & _
+                                ' Card expired
+                                strStatusMessage = lngRefNum & " Declined: Card expired " & _
                                 CStr(.GetDateTime(4)) & " (13)"
                             End If
 
                         Else
 
                             ' Card not found
-                            strErrMsg = lngRefNum & " Error: " & strIssuer & " Card number " & strCardNumber & " not found (0)."
+                            strStatusMessage = lngRefNum & " Error: " & strIssuer & " Card number " & strCardNumber & " not found (0)."
 
                         End If
 
                         .Close()
                     End With
 
-                    If Len(strErrMsg) = 0 Then
+                    If Len(strStatusMessage) = 0 Then
                         ' No validation error
 
                         ' Aggregate holds
@@ -131,11 +131,11 @@ Public Class CardTransactionService
 
                         ' Validate the amount
                         If curAvailBalance < curTransactAmt Then
-                            strErrMsg = lngRefNum & " Declined: Insufficient credit available (14)"
+                            strStatusMessage = lngRefNum & " Declined: Insufficient credit available (14)"
                         Else
 
                             ' Everything is good: generate a verify code
-                            strErrMsg = lngRefNum & " Verify Code: " & CStr(Int(1000 * Rnd())) & "OMB" & CStr(Int(100000 * Rnd())) & " (12)"
+                            strStatusMessage = lngRefNum & " Verify Code: " & CStr(Int(1000 * Rnd())) & "OMB" & CStr(Int(100000 * Rnd())) & " (12)"
 
                             ' Apply hold
                             If blnApplyHold And Err.Number = 0 Then
@@ -149,7 +149,7 @@ Public Class CardTransactionService
                                 CStr(curTransactAmt) & ")"
                                 With cmd
                                     .CommandText = strSQL
-                                    intTotalRows = CInt(.ExecuteNonQuery)
+                                    intTotalRows = .ExecuteNonQuery
                                 End With
 
                                 ' Get transaction ID
@@ -159,11 +159,11 @@ Public Class CardTransactionService
                                     With cmd
                                         .CommandText = strSQL
                                         intAuthTransID = CInt(.ExecuteScalar)
-                                        strErrMsg = lngRefNum & " Hold on " & Format(-curTransactAmt, "$#,##0.00") & " applied by TRID " & CStr(intAuthTransID) & " (12)"
+                                        strStatusMessage = lngRefNum & " Hold on " & Format(-curTransactAmt, "$#,##0.00") & " applied by TRID " & CStr(intAuthTransID) & " (12)"
                                     End With
                                 Else
                                     ' Failed to retrieve ID of entry into Transactions table
-                                    strErrMsg = lngRefNum & " Error: Unable to apply hold (99)"
+                                    strStatusMessage = lngRefNum & " Error: Unable to apply hold (99)"
                                 End If
                             End If
                         End If
@@ -173,11 +173,11 @@ Public Class CardTransactionService
         End If
 
         ' Close the reader and the connection
-        If Err.Number <> 0 And cnnAuthorize.State = ConnectionState.Open Then strErrMsg = lngRefNum & " Error: " & Err.Description & " (99)"
+        If Err.Number <> 0 And cnnAuthorize.State = ConnectionState.Open Then strStatusMessage = lngRefNum & " Error: " & Err.Description & " (99)"
         rdr.Close()
         cnnAuthorize.Close()
 
-        Return strErrMsg
+        Return strStatusMessage
 
     End Function
 
@@ -190,15 +190,15 @@ Public Class CardTransactionService
     <WebMethod()> _
     Public Function VerifyDebit(ByVal strServer As String, ByVal strUser As String, ByVal strPwd As String, ByVal lngMerchantID As Integer, ByVal lngRefNum As Integer, ByVal strCardNumber As String, ByVal lngRelTransactID As Integer, ByVal curTransactAmt As Decimal, ByVal blnReleaseHold As Boolean, ByVal blnCredit As Boolean, ByVal blnUseWS As Boolean) As String
 
-        ' Applies debit against holds to authorized account
+        ' Debits or credits the card against a hold and releases the hold
 
         Dim cnnAuthorize As New SqlConnection
         Dim cmd As SqlCommand
         Dim curAmount As Decimal
         Dim rdr As SqlDataReader = Nothing
-        Dim strSQL, strErrMsg, strTransDate As String
+        Dim strSQL, strStatusMessage, strTransDate As String
         Dim intTotalRows As Integer
-        Dim CreditVoid As String
+        Dim strTransactionType As String
         Dim trans As SqlTransaction = Nothing
 
         On Error Resume Next
@@ -214,7 +214,7 @@ Public Class CardTransactionService
 
         If Err.Number <> 0 Then
             ' Failed to connect to merchant database
-            strErrMsg = "ERROR: " & Err.Description & " (" & CStr(Err.Number) & ")"
+            strStatusMessage = "ERROR: " & Err.Description & " (" & CStr(Err.Number) & ")"
         Else
 
             ' Verify merchant
@@ -224,7 +224,7 @@ Public Class CardTransactionService
                 .CommandType = CommandType.Text
                 .CommandText = strSQL
                 If CInt(.ExecuteScalar) = 0 Then
-                    strErrMsg = "Error: Merchant account " & lngMerchantID & " not found."
+                    strStatusMessage = "Error: Merchant account " & lngMerchantID & " not found."
                 Else
 
                     ' Get hold amount
@@ -241,28 +241,28 @@ Public Class CardTransactionService
                             If .GetByte(0) = 31 Then
                                 strTransDate = CStr(Now)
                                 If blnReleaseHold Then
-                                    ' Decrease hold - restore funds
-                                    CreditVoid = CStr(35)
+                                    ' Release the whole hold
+                                    strTransactionType = "35"
                                     curAmount = -.GetDecimal(1)
                                 Else
-                                    ' Save hold  
-                                    CreditVoid = CStr(34)
+                                    ' Release part of the hold
+                                    strTransactionType = "34"
                                     curAmount = curTransactAmt
                                 End If
 
                             Else
                                 ' The reference transaction is not a hold
-                                strErrMsg = lngRefNum & " Error: Status of reference transaction is not Apply Hold (99)"
+                                strStatusMessage = lngRefNum & " Error: Status of reference transaction is not Apply Hold (99)"
                             End If
 
                         Else
                             ' Could not find hold transaction status
-                            strErrMsg = "Error: Related transaction " & CStr(lngRelTransactID) & " not found."
+                            strStatusMessage = "Error: Related transaction " & CStr(lngRelTransactID) & " not found."
                         End If
 
                     End With
 
-                    If Len(strErrMsg) = 0 And Err.Number = 0 Then
+                    If Len(strStatusMessage) = 0 And Err.Number = 0 Then
                         rdr.Close()
 
                         ' Enable the transaction
@@ -271,17 +271,17 @@ Public Class CardTransactionService
 
                             strSQL = "INSERT Transactions(MerchantID, Reference, CardNumber, TransactionDate, TransactionTypeID, Amount, RelatedTransactionID) VALUES(" & _
                             CStr(lngMerchantID) & ", " & CStr(lngRefNum) & ", " & _
-                            "@CardNumber, '" & strTransDate & "', " & CreditVoid & ", " & _
+                            "@CardNumber, '" & strTransDate & "', " & strTransactionType & ", " & _
                             CStr(curAmount) & ", " & CStr(lngRelTransactID) & ")"
                             .Transaction = trans
                             .CommandText = strSQL
-                            intTotalRows = CInt(.ExecuteNonQuery)
+                            intTotalRows = .ExecuteNonQuery
 
                             ' Determine whether its commit or rollback
                             If intTotalRows <> 1 Then
                                 ' Failed to insert charge into Transactions table
                                 trans.Rollback()
-                                strErrMsg = "Error: Unable to commit transaction " & CStr(lngRelTransactID) & " not found."
+                                strStatusMessage = "Error: Unable to commit transaction " & CStr(lngRelTransactID) & " not found."
                             Else
 
                                 ' Update amount to decrease unless it is a credit
@@ -292,7 +292,7 @@ Public Class CardTransactionService
                                 "@CardNumber, '" & strTransDate & "', 32, " & _
                                 CStr(curTransactAmt) & ", " & CStr(lngRelTransactID) & ")"
                                 .CommandText = strSQL
-                                intTotalRows = CInt(.ExecuteNonQuery)
+                                intTotalRows = .ExecuteNonQuery
 
                                 If intTotalRows = 1 And Err.Number = 0 Then
                                     ' Ok
@@ -307,13 +307,13 @@ Public Class CardTransactionService
 
                                     If intDebitTransID > 0 Then
                                         ' Reference transaction 
-                                        strErrMsg = lngRefNum & If(blnCredit, " Credit ", " Debit ") & Format(curTransactAmt, "$#,##0.00") & " applied by TRID " & CStr(intDebitTransID) & " (32)"
+                                        strStatusMessage = lngRefNum & If(blnCredit, " Credit ", " Debit ") & Format(curTransactAmt, "$#,##0.00") & " applied by TRID " & CStr(intDebitTransID) & " (32)"
                                     Else
-                                        strErrMsg = lngRefNum & " Error: Unable to obtain Transaction ID (99)"
+                                        strStatusMessage = lngRefNum & " Error: Unable to obtain Transaction ID (99)"
                                     End If
                                 Else
                                     ' Failed to insert charge into Transactions table
-                                    strErrMsg = lngRefNum & " Error: Charge transaction didn't commit (99)"
+                                    strStatusMessage = lngRefNum & " Error: Charge transaction didn't commit (99)"
                                     trans.Rollback()
                                 End If
                             End If
@@ -324,11 +324,11 @@ Public Class CardTransactionService
             End With
         End If
 
-        If Err.Number <> 0 And cnnAuthorize.State = ConnectionState.Open Then strErrMsg = lngRefNum & " Error: " & Err.Description & " (99)"
+        If Err.Number <> 0 And cnnAuthorize.State = ConnectionState.Open Then strStatusMessage = lngRefNum & " Error: " & Err.Description & " (99)"
         rdr.Close()
         cnnAuthorize.Close()
 
-        Return strErrMsg
+        Return strStatusMessage
 
     End Function
 
