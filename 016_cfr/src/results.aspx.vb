@@ -27,7 +27,6 @@ Public Class Results
 
         If Len(strSearch) > 0 Then
             strSearch = Replace(strSearch, "+", " ")
-        Else
         End If
 
 
