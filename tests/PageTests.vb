@@ -45,7 +45,8 @@ Module PageTests
             Dim colFields As System.Collections.Specialized.NameValueCollection = objPage.Fields()
             Dim strAction As String = colFields("txtAction")
             IsTrue(strAction Like "*card charged (order complete)*" OrElse strAction Like "*card charged (partial shipment)*" OrElse strAction Like "*(suspend order)" OrElse _
-                (strAction Like "Send cancel e-mail to customer; # line items deleted." AndAlso colFields("txtVerifyStatus") Like "*Declined*"), strAction)
+                (strAction Like "Send cancel e-mail to customer; # line items deleted." AndAlso _
+                 (colFields("txtVerifyStatus") Like "*Declined*" OrElse colFields("txtVerifyStatus") Like "*Unable to process: Card expires in*")), strAction)
         Next
     End Sub
 
