@@ -112,13 +112,13 @@ Public Class frmOrders2
 
         ' Built from item values, for example year 2001 gives "2001 <interval> Orders by
         ' <rowsby>".
-        strTitle = ddlYear.SelectedItem.Value.ToString & " " & ddlInterval.SelectedItem.Value.ToString & _
-            " Orders by " & rblRowsBy.SelectedItem.Value.ToString
+        strTitle = ddlYear.SelectedItem.Value & " " & ddlInterval.SelectedItem.Value & _
+            " Orders by " & rblRowsBy.SelectedItem.Value
 
         ' Month/day/year order, so March 15 of 2001 becomes "3/15/2001".
-        strStartDate = ddlMonth.SelectedItem.Value.ToString & "/" & _
-            ddlDay.SelectedItem.Value.ToString & "/" & _
-            ddlYear.SelectedItem.Value.ToString
+        strStartDate = ddlMonth.SelectedItem.Value & "/" & _
+            ddlDay.SelectedItem.Value & "/" & _
+            ddlYear.SelectedItem.Value
 
 
         ' Item positions are fixed: 0 is row totals, 1 is column totals, 2 is null to zero.
@@ -144,7 +144,7 @@ Public Class frmOrders2
             strCrLf & "   <title>" & strTitle & "</title>" & strCrLf & _
             "   <timeseries> " & strCrLf & _
             "      <datatable>Orders</datatable>" & strCrLf & _
-            "      <rowsby>" & rblRowsBy.SelectedItem.Value.ToString & "</rowsby>" & _
+            "      <rowsby>" & rblRowsBy.SelectedItem.Value & "</rowsby>" & _
             strCrLf & _
             "      <startdate>" & strStartDate & "</startdate>" & strCrLf & _
             "      <starttime>00:00:00AM</starttime>" & strCrLf & _
@@ -197,8 +197,8 @@ Public Class frmOrders2
         Dim objReader As System.IO.StringReader = Nothing
         Dim objXMLReader As Xml.XmlTextReader = Nothing
         Dim strTitle As String
-        Dim artisttr As TableRow
-        Dim artistName As TableCell
+        Dim trwTableRow As TableRow
+        Dim tclCell As TableCell
 
         objReader = New System.IO.StringReader(strResponse)
         objXMLReader = New Xml.XmlTextReader(objReader)
@@ -213,15 +213,15 @@ Public Class frmOrders2
                 ' Consecutive elements that carry attributes become the cells of one row. The row
                 ' ends at the first node without attributes.
                 If .HasAttributes Then
-                    artisttr = New TableRow
+                    trwTableRow = New TableRow
                     While .HasAttributes
-                        artistName = New TableCell
+                        tclCell = New TableCell
                         ' Encoded so that returned text displays as text and not as markup.
-                        artistName.Text = Server.HtmlEncode(.ReadElementString())
-                        artisttr.Cells.Add(artistName)
+                        tclCell.Text = Server.HtmlEncode(.ReadElementString())
+                        trwTableRow.Cells.Add(tclCell)
                         .Read()
                     End While
-                    tblReport2.Rows.Add(artisttr)
+                    tblReport2.Rows.Add(trwTableRow)
 
                 End If
 

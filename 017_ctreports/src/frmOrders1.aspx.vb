@@ -69,14 +69,14 @@ Private Sub ddlInterval_SelectedIndexChanged(ByVal sender As Object, ByVal e As 
 End Sub
 
 Private Sub cmdResponse_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdResponse.Click
-Dim rdt As New IXVERAReports.ReportsWS
-Dim atrXML As New IXVERAReports.Authenticate
-Dim rdtRem As New RemReports.ReportsWS
-Dim atrXMLRem As New RemReports.Authenticate
+Dim rpt As New IXVERAReports.ReportsWS
+Dim authent As New IXVERAReports.Authenticate
+Dim rptRem As New RemReports.ReportsWS
+Dim authentRem As New RemReports.Authenticate
 
 'CREATE REPORT STRING
-   strTitle = ddlYear.SelectedItem.Value.ToString & " " & ddlInterval.SelectedItem.Value.ToString & " Orders by " & rblRowsBy.SelectedItem.Value.ToString
-   strStartDate = ddlMonth.SelectedItem.Value.ToString & "/" & ddlDay.SelectedItem.Value.ToString & "/" & ddlYear.SelectedItem.Value.ToString
+   strTitle = ddlYear.SelectedItem.Value & " " & ddlInterval.SelectedItem.Value & " Orders by " & rblRowsBy.SelectedItem.Value
+   strStartDate = ddlMonth.SelectedItem.Value & "/" & ddlDay.SelectedItem.Value & "/" & ddlYear.SelectedItem.Value
    If cblFormat.Items(0).Selected Then strRowTotals = "Yes" Else strRowTotals = "No"
    If cblFormat.Items(1).Selected Then strColTotals = "Yes" Else strColTotals = "No"
    If cblFormat.Items(2).Selected Then strNullToZero = "Yes" Else strNullToZero = "No"
@@ -85,7 +85,7 @@ Dim atrXMLRem As New RemReports.Authenticate
             "   <title>" & strTitle & "</title>" & strCrLf & _
             "   <timeseries> " & strCrLf & _
             "      <datatable>Orders</datatable>" & strCrLf & _
-            "      <rowsby>" & rblRowsBy.SelectedItem.Value.ToString & "</rowsby>" & strCrLf & _
+            "      <rowsby>" & rblRowsBy.SelectedItem.Value & "</rowsby>" & strCrLf & _
             "      <startdate>" & strStartDate & "</startdate>" & strCrLf & _
             "      <starttime>00:00:00AM</starttime>" & strCrLf & _
             "      <interval>" & ddlInterval.SelectedItem.ToString & "</interval>" & strCrLf & _
@@ -101,21 +101,21 @@ Dim atrXMLRem As New RemReports.Authenticate
 
 
    If chkRemoteWS.Checked Then
-      With atrXMLRem
+      With authentRem
          .ServerName = "MIRALIX-MS7"
          .UserName = txtUserID.Text
          .Password = txtPassword.Text
       End With
-      rdtRem.AuthenticateValue = atrXMLRem
-      txtDoc.Text = Replace(rdtRem.TimeSeriesReport(strXML), vbLf, strCrLf)
+      rptRem.AuthenticateValue = authentRem
+      txtDoc.Text = Replace(rptRem.TimeSeriesReport(strXML), vbLf, strCrLf)
    Else
-      With atrXML
+      With authent
          .ServerName = "(local)"
          .UserName = txtUserID.Text
          .Password = txtPassword.Text
       End With
-      rdt.AuthenticateValue = atrXML
-      txtDoc.Text = Replace(rdt.TimeSeriesReport(strXML), vbLf, strCrLf)
+      rpt.AuthenticateValue = authent
+      txtDoc.Text = Replace(rpt.TimeSeriesReport(strXML), vbLf, strCrLf)
    End If
 
 End Sub

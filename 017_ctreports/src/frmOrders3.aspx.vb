@@ -73,9 +73,9 @@ Public Class frmOrders3
         Dim remAppAuthenticate As New RemReports.Authenticate
 
 
-        strTitle = ddlYear.SelectedItem.Value.ToString + " " + ddlInterval.SelectedItem.Value.ToString + " Orders by " + rblRowsBy.SelectedItem.Value.ToString
+        strTitle = ddlYear.SelectedItem.Value + " " + ddlInterval.SelectedItem.Value + " Orders by " + rblRowsBy.SelectedItem.Value
         ' The start date is built in month/day/year order from the three lists.
-        strStartDate = ddlMonth.SelectedItem.Value.ToString + "/" + ddlDay.SelectedItem.Value.ToString + "/" + ddlYear.SelectedItem.Value.ToString
+        strStartDate = ddlMonth.SelectedItem.Value + "/" + ddlDay.SelectedItem.Value + "/" + ddlYear.SelectedItem.Value
 
         ' The first three items of cblFormat are read by position: 0 is row totals, 1 is column
         ' totals and 2 is null-to-zero. Reordering the list changes which option each one sets.
@@ -104,7 +104,7 @@ Public Class frmOrders3
                 "   <title>" + strTitle + "</title>" + strCrLf + _
                 "   <timeseries> " + strCrLf + _
                 "      <datatable>Orders</datatable>" + strCrLf + _
-                "      <rowsby>" + rblRowsBy.SelectedItem.Value.ToString + "</rowsby>" + strCrLf + _
+                "      <rowsby>" + rblRowsBy.SelectedItem.Value + "</rowsby>" + strCrLf + _
                 "      <startdate>" + strStartDate + "</startdate>" + strCrLf + _
                 "      <starttime>00:00:00AM</starttime>" + strCrLf + _
                 "      <interval>" + ddlInterval.SelectedItem.ToString + "</interval>" + strCrLf + _
@@ -150,7 +150,7 @@ Public Class frmOrders3
     Private Sub FillTable(ByVal strResponse As String)
 
         Dim sreWS As System.IO.StringReader = Nothing
-        Dim strRootNode As String
+        Dim strReportTitle As String
         Dim xReader As System.Xml.XmlTextReader = Nothing
         Dim cell As TableCell = Nothing
         Dim blnColHead As Boolean
@@ -171,7 +171,7 @@ Public Class frmOrders3
             .Read()
 
             'Get the value of the title element
-            strRootNode = "MiraLix Consumer Electronics " + xReader.ReadElementString("title")
+            strReportTitle = "MiraLix Consumer Electronics " + xReader.ReadElementString("title")
 
             'Write the root node element into the table
             Dim trFirstRow As New System.Web.UI.WebControls.TableRow
@@ -190,7 +190,7 @@ Public Class frmOrders3
                 Else
                     .ColumnSpan = ddlDataCols.SelectedIndex + 2
                 End If
-                .Text = strRootNode
+                .Text = strReportTitle
                 trFirstRow.Cells.Add(tchTitle)
                 tblReport.Rows.Add(trFirstRow)
             End With
@@ -221,7 +221,7 @@ Public Class frmOrders3
                             If blnColHead Then
                                 .HorizontalAlign = HorizontalAlign.Center
                             End If
-                            .ID = xReader.GetAttribute(0).ToString
+                            .ID = xReader.GetAttribute(0)
                             ' ReadElementString leaves the reader past this element's end tag. The
                             ' Read below then advances once more before the loop tests for
                             ' attributes again.

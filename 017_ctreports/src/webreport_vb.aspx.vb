@@ -85,9 +85,9 @@ Public Class frmCTReport
 
 
         ' built report title for timeseries reports
-        strTitle = ddlYear.SelectedItem.Value.ToString & " " & _
-                   ddlInterval.SelectedItem.Value.ToString & _
-                  " Orders by " & rblRowsBy.SelectedItem.Value.ToString
+        strTitle = ddlYear.SelectedItem.Value & " " & _
+                   ddlInterval.SelectedItem.Value & _
+                  " Orders by " & rblRowsBy.SelectedItem.Value
 
         ' check for non-existent value and adjust to nearest valid day for month
         Dim itmMonth As ListItem
@@ -97,7 +97,7 @@ Public Class frmCTReport
         If itmMonth.ToString() = "Feb" And ddlDay.SelectedIndex > 27 Then
             ddlDay.SelectedIndex = 27
         End If
-        ' ItemToString gives the month text here, while the code below reads the numeric Value;
+        ' ToString gives the month's text here, while the code below reads the numeric Value;
         ' index 30, the 31st, becomes the 30th.
         If InStr("Apr Jun Sep Nov", itmMonth.ToString()) > 0 And ddlDay.SelectedIndex = 30 Then
             ddlDay.SelectedIndex = 29
@@ -112,8 +112,8 @@ Public Class frmCTReport
         ' earlier one in that set, for example 11 to index 9 and 5 to index 3.
         If strInterval = "Quarter" Then
             ddlDay.SelectedIndex = 0
-            If InStr("14710", ddlMonth.SelectedItem.Value.ToString) = 0 Then
-                dblMonthNum = Val(ddlMonth.SelectedItem.Value.ToString)
+            If InStr("14710", ddlMonth.SelectedItem.Value) = 0 Then
+                dblMonthNum = Val(ddlMonth.SelectedItem.Value)
                 If dblMonthNum > 9 Then
                     ddlMonth.SelectedIndex = 9
                 Else
@@ -131,9 +131,9 @@ Public Class frmCTReport
         ElseIf strInterval = "Month" Then
             ddlDay.SelectedIndex = 0
         ElseIf strInterval = "Week" Then
-            strStartDate = ddlMonth.SelectedItem.Value.ToString & "/" & _
-                           ddlDay.SelectedItem.Value.ToString & "/" & _
-                           ddlYear.SelectedItem.Value.ToString
+            strStartDate = ddlMonth.SelectedItem.Value & "/" & _
+                           ddlDay.SelectedItem.Value & "/" & _
+                           ddlYear.SelectedItem.Value
             Dim datTest As Date
             ' CDate parses with the current culture, so this month/day/year string needs a
             ' month-first date format.
@@ -160,9 +160,9 @@ Public Class frmCTReport
         End If
 
         ' Built again after the changes above so the request carries the adjusted date.
-        strStartDate = ddlMonth.SelectedItem.Value.ToString & "/" & _
-                       ddlDay.SelectedItem.Value.ToString & "/" & _
-                       ddlYear.SelectedItem.Value.ToString
+        strStartDate = ddlMonth.SelectedItem.Value & "/" & _
+                       ddlDay.SelectedItem.Value & "/" & _
+                       ddlYear.SelectedItem.Value
 
         ' translate check box selections to XML-compatible Yes/No
         If cblFormat.Items(0).Selected Then
@@ -190,7 +190,7 @@ Public Class frmCTReport
                  "   <title>" & strTitle & "</title>" & strCrLf & _
                                 "   <timeseries> " & strCrLf & _
                  "      <datatable>Orders</datatable>" & strCrLf & _
-                 "      <rowsby>" & rblRowsBy.SelectedItem.Value.ToString & "</rowsby>" & strCrLf & _
+                 "      <rowsby>" & rblRowsBy.SelectedItem.Value & "</rowsby>" & strCrLf & _
                  "      <startdate>" & strStartDate & "</startdate>" & strCrLf & _
                  "      <starttime>00:00:00AM</starttime>" & strCrLf & _
                  "      <interval>" & ddlInterval.SelectedItem.ToString & "</interval>" & strCrLf & _
@@ -256,7 +256,6 @@ Public Class frmCTReport
         Dim srdXML As StringReader = Nothing
         Dim strReportTitle As String
         Dim xtrXML As XmlTextReader = Nothing
-        tclProductCell = Nothing
 
         srdXML = New StringReader(strResponse)
         xtrXML = New XmlTextReader(srdXML)
@@ -269,11 +268,8 @@ Public Class frmCTReport
 
             ' Add title
             strReportTitle = "MiraLix Consumer Electronics " & .ReadElementString("title")
-            Dim thcTitleCell As TableHeaderCell
+            Dim thcTitle As New TableHeaderCell()
             Dim trwTitleRow As New TableRow()
-            thcTitleCell = New TableHeaderCell()
-            Dim thcTitle As TableHeaderCell
-            thcTitle = thcTitleCell
             thcTitle.HorizontalAlign = HorizontalAlign.Center
             thcTitle.BackColor = Drawing.Color.FromArgb(50, 110, 160)
             thcTitle.ForeColor = Drawing.Color.White
@@ -285,7 +281,7 @@ Public Class frmCTReport
                 thcTitle.ColumnSpan = ddlDataCols.SelectedIndex + 2
             End If
             thcTitle.Text = strReportTitle
-            trwTitleRow.Cells.Add(thcTitleCell)
+            trwTitleRow.Cells.Add(thcTitle)
             tblReport.Rows.Add(trwTitleRow)
 
             blnColumnHeader = True
@@ -306,26 +302,20 @@ Public Class frmCTReport
                     While .HasAttributes
 
                         If blnColumnHeader Then
-                            Dim thcTableCell As TableHeaderCell
-                            thcTableCell = New TableHeaderCell()
-                            Dim thcChild As TableHeaderCell
-                            thcChild = thcTableCell
-                            thcChild.BackColor = Drawing.Color.FromArgb(50, 110, 160)
-                            thcChild.ForeColor = Drawing.Color.White
+                            Dim thcTableCell As New TableHeaderCell()
+                            thcTableCell.BackColor = Drawing.Color.FromArgb(50, 110, 160)
+                            thcTableCell.ForeColor = Drawing.Color.White
                             tclProductCell = thcTableCell
                         Else
                             tclProductCell = New TableCell()
                         End If
 
-                        Dim tclChild As TableCell
-                        tclChild = tclProductCell
                         ' Only the first cell of each row, its label, is centered; the others
                         ' inherit right alignment from the row.
-                        If blnRowHeader Then tclChild.HorizontalAlign = HorizontalAlign.Center
+                        If blnRowHeader Then tclProductCell.HorizontalAlign = HorizontalAlign.Center
                         ' The cell ID comes from the value of the element's first attribute.
-                        tclChild.ID = xtrXML.GetAttribute(0).ToString
-                        tclChild.Text = xtrXML.ReadElementString
-                        tclChild = Nothing
+                        tclProductCell.ID = xtrXML.GetAttribute(0)
+                        tclProductCell.Text = xtrXML.ReadElementString
 
                         trwTableRow.Cells.Add(tclProductCell)
 
