@@ -133,52 +133,51 @@ Public Class frmCTReport
         Dim RemoteWS As New RemReports.ReportsWS
         RemoteWS.Timeout = intRemoteTimeout
         Dim RemoteAuth As New RemReports.Authenticate
-        Dim strResponse As String
         Dim dtTemp As Date
-        Dim s As String
-        Dim dbl As Double
+        Dim strInterval As String
+        Dim dblMonthNum As Double
 
         ' Prepare Request and Request Message
         If Trace.IsEnabled Then
             Trace.Write("Start prepare request")
         End If
-        strTitle = ddlYear.SelectedItem.Value.ToString & " " & ddlInterval.SelectedItem.Value.ToString & " Orders by " & rblRowsBy.SelectedItem.Value.ToString
-        Dim litemTemp As ListItem = ddlMonth.SelectedItem
+        strTitle = ddlYear.SelectedItem.Value & " " & ddlInterval.SelectedItem.Value & " Orders by " & rblRowsBy.SelectedItem.Value
+        Dim itmMonth As ListItem = ddlMonth.SelectedItem
         ' Monthly adjust for days
-        If litemTemp.ToString = "Feb" And ddlDay.SelectedIndex > 27 Then
+        If itmMonth.ToString = "Feb" And ddlDay.SelectedIndex > 27 Then
             ddlDay.SelectedIndex = 27
         End If
         ' Disallow 31st for Apr, Jun, Sep and Nov
-        If InStr("Apr Jun Sep Nov", litemTemp.ToString) > 0 And ddlDay.SelectedIndex = 30 Then
+        If InStr("Apr Jun Sep Nov", itmMonth.ToString) > 0 And ddlDay.SelectedIndex = 30 Then
             ddlDay.SelectedIndex = 29
         End If
-        litemTemp = Nothing
+        itmMonth = Nothing
         ' Adjust for sanity
-        s = ddlInterval.SelectedItem.ToString
+        strInterval = ddlInterval.SelectedItem.ToString
         ' The interval is compared by its display text, so the list texts must stay "Quarter",
         ' "Month" and "Week".
-        If s = "Quarter" Then
+        If strInterval = "Quarter" Then
             ' Default to first day of the quarter
             ddlDay.SelectedIndex = 0
             ' If month isn't 1, 4, 7 or 10, select nearest quarter start
-            If InStr("14710", ddlMonth.SelectedItem.Value.ToString) = 0 Then
-                dbl = Val(ddlMonth.SelectedItem.Value.ToString)
-                If dbl > 9 Then
+            If InStr("14710", ddlMonth.SelectedItem.Value) = 0 Then
+                dblMonthNum = Val(ddlMonth.SelectedItem.Value)
+                If dblMonthNum > 9 Then
                     ddlMonth.SelectedIndex = 9
-                ElseIf dbl > 6 Then
+                ElseIf dblMonthNum > 6 Then
                     ddlMonth.SelectedIndex = 6
-                ElseIf dbl > 3 Then
+                ElseIf dblMonthNum > 3 Then
                     ddlMonth.SelectedIndex = 3
                 Else
                     ddlMonth.SelectedIndex = 0
                 End If
             End If
-        ElseIf s = "Month" Then
+        ElseIf strInterval = "Month" Then
             ' Default to first day of the month
             ddlDay.SelectedIndex = 0
-        ElseIf s = "Week" Then
+        ElseIf strInterval = "Week" Then
             ' If day doesn't start on Sunday, select nearest week start
-            strStartDate = ddlMonth.SelectedItem.Value.ToString & "/" & ddlDay.SelectedItem.Value.ToString & "/" & ddlYear.SelectedItem.Value.ToString
+            strStartDate = ddlMonth.SelectedItem.Value & "/" & ddlDay.SelectedItem.Value & "/" & ddlYear.SelectedItem.Value
             dtTemp = CDate(strStartDate)
             ' Moves back to the preceding Sunday by subtracting the day-of-week number: Thursday
             ' 3/15/2001 has DayOfWeek 4, giving Sunday 3/11/2001. 1/1/2001 is excluded, so it is
@@ -205,22 +204,20 @@ Public Class frmCTReport
         If blnTyped Then
             ' The typed request needs a zero-padded year-month-day date: year 2001, month 3 and
             ' day 5 give "2001-03-05".
-            strStartDate = ddlYear.SelectedItem.Value.ToString & "-"
+            strStartDate = ddlYear.SelectedItem.Value & "-"
             Dim strMonth As String = ddlMonth.SelectedItem.Value
-            If Val(strMonth.ToString) < 10 Then
-                strStartDate = strStartDate & "0" & strMonth.ToString
+            If Val(strMonth) < 10 Then
+                strStartDate = strStartDate & "0" & strMonth
             Else
-                strStartDate = strStartDate & strMonth.ToString
+                strStartDate = strStartDate & strMonth
             End If
-            strMonth = Nothing
             strStartDate = strStartDate & "-"
             Dim strDay As String = ddlDay.SelectedItem.Value
-            If Val(strDay.ToString) < 10 Then
-                strStartDate = strStartDate & "0" & strDay.ToString
+            If Val(strDay) < 10 Then
+                strStartDate = strStartDate & "0" & strDay
             Else
-                strStartDate = strStartDate & strDay.ToString
+                strStartDate = strStartDate & strDay
             End If
-            strDay = Nothing
             ' Adjust style of request header for differing schemas
             If cblFormat.Items(0).Selected Then
                 strRowTotals = "true"   ' Typed boolean data type
@@ -243,7 +240,7 @@ Public Class frmCTReport
                             & "   <title>" & strTitle & "</title>" & strCrLf _
                             & "   <timeseries> " & strCrLf _
                             & "      <datatable>Orders</datatable>" & strCrLf _
-                            & "      <rowsby>" & rblRowsBy.SelectedItem.Value.ToString & "</rowsby>" & strCrLf _
+                            & "      <rowsby>" & rblRowsBy.SelectedItem.Value & "</rowsby>" & strCrLf _
                             & "      <startdate>" & strStartDate & "</startdate>" & strCrLf _
                             & "      <starttime>00:00:00</starttime>" & strCrLf _
                             & "      <interval>" & ddlInterval.SelectedItem.ToString & "</interval>" & strCrLf _
@@ -262,7 +259,7 @@ Public Class frmCTReport
             Dim clsCTS As New clsTS_Typed
             With clsCTS
                 .datatable = "Orders"
-                .rowsby = rblRowsBy.SelectedItem.Value.ToString
+                .rowsby = rblRowsBy.SelectedItem.Value
                 .startdate = strStartDate
                 .starttime = "00:00:00"
                 .interval = ddlInterval.SelectedItem.ToString
@@ -293,7 +290,7 @@ Public Class frmCTReport
                 .title = strTitle
                 .timeseries = clsCTS
             End With
-            ' Store the the CT Request object in XML format
+            ' Store the CT Request object in XML format
             ' Serialize objects to XML files
             Dim xmlser As New XmlSerializer(GetType(clsCT_Typed))
 
@@ -309,7 +306,7 @@ Public Class frmCTReport
             reader.Close()
         Else
             ' Untyped crosstab request handling
-            strStartDate = ddlMonth.SelectedItem.Value.ToString & "/" & ddlDay.SelectedItem.Value.ToString & "/" & ddlYear.SelectedItem.Value.ToString
+            strStartDate = ddlMonth.SelectedItem.Value & "/" & ddlDay.SelectedItem.Value & "/" & ddlYear.SelectedItem.Value
             ' Adjust style of request header for differing schemas
             If cblFormat.Items(0).Selected Then
                 strRowTotals = "Yes"
@@ -332,7 +329,7 @@ Public Class frmCTReport
                             & "   <title>" & strTitle & "</title>" & strCrLf _
                             & "   <timeseries> " & strCrLf _
                             & "      <datatable>Orders</datatable>" & strCrLf _
-                            & "      <rowsby>" & rblRowsBy.SelectedItem.Value.ToString & "</rowsby>" & strCrLf _
+                            & "      <rowsby>" & rblRowsBy.SelectedItem.Value & "</rowsby>" & strCrLf _
                             & "      <startdate>" & strStartDate & "</startdate>" & strCrLf _
                             & "      <starttime>00:00:00AM</starttime>" & strCrLf _
                             & "      <interval>" & ddlInterval.SelectedItem.ToString & "</interval>" & strCrLf _
@@ -348,10 +345,10 @@ Public Class frmCTReport
             End With
             ' Untyped
             ' Feed to Untyped Class Timeseries
-            Dim clsCTS1U As New clsTS_Untyped
-            With clsCTS1U
+            Dim clsCTSU As New clsTS_Untyped
+            With clsCTSU
                 .datatable = "Orders"
-                .rowsby = rblRowsBy.SelectedItem.Value.ToString
+                .rowsby = rblRowsBy.SelectedItem.Value
                 .startdate = strStartDate
                 .starttime = "00:00:00AM"
                 .interval = ddlInterval.SelectedItem.ToString
@@ -364,19 +361,19 @@ Public Class frmCTReport
                 .format = "XML"
             End With
             ' Feed to Untyped Class Crosstab
-            Dim clsCT1u As New clsCT_Untyped
-            With clsCT1u
+            Dim clsCTU As New clsCT_Untyped
+            With clsCTU
                 .title = strTitle
-                .timeseries = clsCTS1U
+                .timeseries = clsCTSU
             End With
-            ' Store the the CT Request object in XML format
+            ' Store the CT Request object in XML format
             ' Serialize objects to XML files
             Dim xmlser As New XmlSerializer(GetType(clsCT_Untyped))
 
             ' Write the CT Request file - untyped
             Dim writer As New StreamWriter(Path.Combine(Path.GetTempPath(), "CT_Untyped.xml"), False)
             ' Writing to StreamWriter object
-            xmlser.Serialize(writer, clsCT1u)
+            xmlser.Serialize(writer, clsCTU)
             ' Close the object stream
             writer.Close()
 
@@ -454,7 +451,6 @@ Public Class frmCTReport
                 FillTable(ws.TimeSeriesReport(strXML))
             End If
         Catch ex As WebException
-            Dim webEx As WebException = CType(ex, WebException)
             lblError.Text = "Web service didn't respond within "
             If chkRemoteWS.Checked = True Then
                 ' The timeout is in milliseconds, so 15000 is shown as 15 seconds.
@@ -475,7 +471,7 @@ Public Class frmCTReport
     ''' and marks the current pass invalid.
     ''' </summary>
     Private Sub ValidationError(ByVal sender As Object, ByVal args As System.Xml.Schema.ValidationEventArgs)
-        lblError.Text = lblError.Text & args.Message.ToString()
+        lblError.Text = lblError.Text & args.Message
         lblError.Visible = True
         tblReport.Visible = False
         blnValid = False
@@ -597,7 +593,7 @@ Public Class frmCTReport
                                 .HorizontalAlign = HorizontalAlign.Center
                             End If
                             ' The cell ID comes from the element's first attribute.
-                            .ID = xtr.GetAttribute(0).ToString
+                            .ID = xtr.GetAttribute(0)
                             .Text = xtr.ReadElementString()
                         End With
                             tr2.Cells.Add(tcell)
@@ -618,30 +614,28 @@ Public Class frmCTReport
 
         ' Set default data column and title when interval changed
 
-        Dim ddlTemp As DropDownList = ddlInterval
 
         ' txtInterval remembers the last applied interval, so reselecting the same one keeps any
         ' data-column choice the user made.
-        If ddlTemp.SelectedItem.ToString = txtInterval.Text Then
+        If ddlInterval.SelectedItem.ToString = txtInterval.Text Then
             Exit Sub
         End If
-        txtInterval.Text = ddlTemp.SelectedItem.ToString
+        txtInterval.Text = ddlInterval.SelectedItem.ToString
 
         ' Find associated index for positioning DDL
 
-        If ddlTemp.SelectedIndex = 0 Then
+        If ddlInterval.SelectedIndex = 0 Then
             ddlDataCols.SelectedIndex = 3
             strTitleInt = "Quarterly"
-        ElseIf ddlTemp.SelectedIndex = 1 Then
+        ElseIf ddlInterval.SelectedIndex = 1 Then
             ddlDataCols.SelectedIndex = 11
             strTitleInt = "Monthly"
-        ElseIf ddlTemp.SelectedIndex = 2 Then
+        ElseIf ddlInterval.SelectedIndex = 2 Then
             ddlDataCols.SelectedIndex = 12
             strTitleInt = "Weekly"
-        ElseIf ddlTemp.SelectedIndex = 3 Then
+        ElseIf ddlInterval.SelectedIndex = 3 Then
             strTitleInt = "Daily"
             ddlDataCols.SelectedIndex = 6
         End If
-        ddlTemp = Nothing
     End Sub
 End Class
