@@ -58,14 +58,8 @@ Public Class LogMessages
   End Function
 
   Public Overrides Function GetInitializer(ByVal methodInfo As LogicalMethodInfo, ByVal attribute As SoapExtensionAttribute) As Object
-    Dim oAttribute As LogMessagesAttribute
-    Dim strLogFile As String
-
-    oAttribute = CType(attribute, LogMessagesAttribute)
-    strLogFile = oAttribute.strLogFile
-
     ' The returned path is passed to Initialize for each call.
-    Return strLogFile
+    Return CType(attribute, LogMessagesAttribute).strLogFile
   End Function
 
   Public Overrides Sub Initialize(ByVal initializer As Object)

@@ -120,7 +120,7 @@ Public Class ReportsWS
         ' Parse the XML client request into variables
         Dim objStrReq As StringReader
         Dim objXMLReq As XmlTextReader
-        Dim strError As String
+        Dim strReport As String
         Dim strSQL As String
         Dim strTable As String
 
@@ -195,9 +195,9 @@ Public Class ReportsWS
         strSQL = WriteOrdersQuery()
 
         ' Generate the report
-        strError = GenerateReport(strSQL)
+        strReport = GenerateReport(strSQL)
 
-        Return (strError)
+        Return strReport
     End Function
 
     Private Sub ValidationError(ByVal sender As Object, _
@@ -288,7 +288,7 @@ Public Class ReportsWS
         ' Parse the XML client request into variables
         Dim objStrReq As StringReader
         Dim objXMLReq As XmlTextReader
-        Dim strError As String
+        Dim strReport As String
         Dim strSQL As String
         Dim strTable As String
 
@@ -347,9 +347,9 @@ Public Class ReportsWS
         strSQL = WriteOrdersQuery()
 
         ' Generate the report
-        strError = GenerateReport(strSQL)
+        strReport = GenerateReport(strSQL)
 
-        Return (strError)
+        Return strReport
     End Function
 
     Private Function WriteOrdersQuery() As String
@@ -480,20 +480,20 @@ Public Class ReportsWS
         For i = 1 To CInt(strDataCols)
             Select Case strInterval
                 Case "Quarter"
-                    datWorkDate = CDate(datStartDate.AddMonths(3 * (i - 1)))
+                    datWorkDate = datStartDate.AddMonths(3 * (i - 1))
                     strHeaderRow(0, i) = CStr(datWorkDate.Year) & "Q" & CStr(((datWorkDate.Month - 1) \ 3) + 1)
                 Case "Month"
-                    datWorkDate = CDate(datStartDate.AddMonths(i - 1))
+                    datWorkDate = datStartDate.AddMonths(i - 1)
                     strHeaderRow(0, i) = Format(datWorkDate, "MMM") & " " & CStr(datWorkDate.Year)
                 Case "Week"
-                    datWorkDate = CDate(datStartDate.AddDays(7 * (i - 1)))
+                    datWorkDate = datStartDate.AddDays(7 * (i - 1))
                     If datStartDate = #12/31/2000# And i = 1 Then ' Special case for week 1 problem
                         strHeaderRow(0, i) = "2001W1"
                     Else
                         strHeaderRow(0, i) = datWorkDate.Year & "W" & CStr((datWorkDate.DayOfYear \ 7) + 1)
                     End If
                 Case "Day"
-                    datWorkDate = CDate(datStartDate.AddDays(i - 1))
+                    datWorkDate = datStartDate.AddDays(i - 1)
                     strHeaderRow(0, i) = Format(datWorkDate, "M/d/yyyy")
             End Select
         Next i
