@@ -22,7 +22,7 @@ for h in remotedb.example MIRALIX-MS7 REPORTS-SRV7 bankserver.example www.ups.co
   grep -q " $h\$" /etc/hosts || echo "127.0.0.1 $h" >> /etc/hosts
 done
 pgrep -f stubs/sqlserver/tds_server.py >/dev/null ||
-  nohup python3 stubs/sqlserver/tds_server.py db FentaVex=IXVERA_Cust ZenveLin=IXVERA_Prod > $run/sqlserver.log 2>&1 &
+  nohup python3 stubs/sqlserver/tds_server.py db > $run/sqlserver.log 2>&1 &
 pgrep -f stubs/ups/ups_rates.py >/dev/null || nohup python3 stubs/ups/ups_rates.py > $run/ups.log 2>&1 &
 export MONO_IOMAP=all
 dotnet build OrderFulfilment.slnx -nologo -v q >/dev/null

@@ -1,5 +1,5 @@
 -- IXVERA_Cust: customers, their cards and ship-to addresses, orders, line items and invoices.
--- Plain schema and seed data for the SQL Server stand-in (stubs/sqlserver); 010 opens it as FentaVex.
+-- Plain schema and seed data for the SQL Server stand-in (stubs/sqlserver).
 -- Cards are those of OMB_Network's Authorize table: customers 1000007, 1000057, ... (k % 50 = 7) hold canceled
 -- cards, 1000003, 1000023, ... (k % 20 = 3) have little credit left, and 1000011, 1000051, ... (k % 40 = 11) cards expired.
 CREATE TABLE Customers (CustID int PRIMARY KEY, FirstName varchar(20), LastName varchar(30), Address varchar(50),

@@ -1,5 +1,5 @@
 -- IXVERA_Prod: products, their distributors and the purchase orders sent to them.
--- Plain schema and seed data for the SQL Server stand-in (stubs/sqlserver); 010 opens it as ZenveLin.
+-- Plain schema and seed data for the SQL Server stand-in (stubs/sqlserver).
 CREATE TABLE Products (ItemID int PRIMARY KEY, SKU varchar(20), Outsourced bit, NetPrice money, Cost money,
   ShipWeight smallint, BeginningInventory smallint, ReceivedInPeriod smallint, ShippedInPeriod smallint,
   CommittedNow smallint, BrandID varchar(10), Model varchar(20), Description varchar(100));

@@ -127,14 +127,14 @@ Public Class clsTestForm
         strGammaPwd = "GAMMA_PASSWORD"
         strGammaIP = "203.0.113.10"
 
-        ' Compose the connection string to the FentaVex database
+        ' Compose the connection string to the IXVERA_Cust database
         strCustConn = "Data Source=" & strCustServer & _
-            ";Initial Catalog=FentaVex;UID=" & strCustUser & ";PWD=" & _
+            ";Initial Catalog=IXVERA_Cust;UID=" & strCustUser & ";PWD=" & _
             strCustPwd
 
-        ' Compose the connection string to the ZenveLin database
+        ' Compose the connection string to the IXVERA_Prod database
         strProdConn = "Data Source=" & strProdServer & _
-            ";Initial Catalog=ZenveLin;UID=" & strProdUser & ";PWD=" & _
+            ";Initial Catalog=IXVERA_Prod;UID=" & strProdUser & ";PWD=" & _
             strProdPwd
 
         strNetConn = "Data Source=" & strNetServer & _
@@ -232,7 +232,7 @@ Public Class clsTestForm
         ' ********** Define the order details **********
         ' Connect to the customers database
         cnCustConn.ConnectionString = "Data Source=" & strCustServer & _
-                ";Initial Catalog=FentaVex;UID=" & strCustUser & _
+                ";Initial Catalog=IXVERA_Cust;UID=" & strCustUser & _
                 ";PWD=" & strCustPwd
         cnCustConn.Open()
 
@@ -352,7 +352,7 @@ Public Class clsTestForm
             ' If desired, start a connection and transactions so we can roll back
             ' if any other updates fail
             cnCust2Conn.ConnectionString = "Data Source=" & strCustServer & _
-                    ";Initial Catalog=FentaVex;UID=" & strCustUser & _
+                    ";Initial Catalog=IXVERA_Cust;UID=" & strCustUser & _
                     ";PWD=" & strCustPwd
             cnCust2Conn.Open()
             transOrder = cnCust2Conn.BeginTransaction(IsolationLevel.ReadCommitted)
@@ -376,7 +376,7 @@ Public Class clsTestForm
         If lngOrderID > 0 Then
             ' Connect to the products database
             cnProdConn.ConnectionString = "Data Source=" & strProdServer & _
-                    ";Initial Catalog=ZenveLin;UID=" & strProdUser & _
+                    ";Initial Catalog=IXVERA_Prod;UID=" & strProdUser & _
                     ";PWD=" & strProdPwd
             cnProdConn.Open()
             cmProd = cnProdConn.CreateCommand
@@ -553,7 +553,7 @@ Exit_This_Sub:
             "ExpDate FROM CustCards WHERE CustID = " & lngCustID & _
             " AND CardID = " & bytCardID
         cnCust.ConnectionString = "Data Source=" & strCustServer & _
-                ";Initial Catalog=FentaVex;UID=" & strCustUser & _
+                ";Initial Catalog=IXVERA_Cust;UID=" & strCustUser & _
                 ";PWD=" & strCustPwd
         cnCust.Open()
         cmCust = cnCust.CreateCommand()
@@ -751,7 +751,7 @@ Exit_Verify_Card:
 
         ' Get number of line items in this order
         cnCust.ConnectionString = "Data Source=" & strCustServer & _
-                    ";Initial Catalog=FentaVex;UID=" & strCustUser & _
+                    ";Initial Catalog=IXVERA_Cust;UID=" & strCustUser & _
                     ";PWD=" & strCustPwd
         cnCust.Open()
         cmCust = cnCust.CreateCommand

@@ -617,9 +617,6 @@ class Server(socketserver.ThreadingTCPServer):
 
 if __name__ == "__main__":
     load_databases(sys.argv[1])
-    for alias in sys.argv[2:]:
-        name, other = alias.lower().split("=")
-        DATABASES[name] = DATABASES[other]
     port = 1433
     with Server(("127.0.0.1", port), Session) as server:
         print("SQL Server stand-in on 127.0.0.1:%d, databases: %s" % (port, ", ".join(sorted(DATABASES))),
