@@ -12,7 +12,7 @@ Class clsShipCost
 
         Dim objHttp As ServerXMLHTTP40 = New ServerXMLHTTP40Class
 
-        On Error GoTo L0
+        On Error GoTo ErrorHandler
 
         Dim strUrl As String
         Dim strContent() As String
@@ -31,7 +31,7 @@ Class clsShipCost
         With objHttp
 
             ' The four timeouts are in milliseconds, for resolve, connect, send and receive. A
-            ' stall raises an error that jumps to L0.
+            ' stall raises an error that jumps to ErrorHandler.
             .setTimeouts(5000, 5000, 5000, 10000)
 
             .open("GET", strUrl)
@@ -52,9 +52,9 @@ Class clsShipCost
                     Case 4
                         GetUpsCost = strContent(10)
                     Case 5
-                        GetUpsCost = "Error: " & strContent(CInt(byteResult)) & " (-5)"
+                        GetUpsCost = "Error: " & strContent(byteResult) & " (-5)"
                     Case 6
-                        GetUpsCost = "Error: " & strContent(CInt(byteResult)) & " (-6)"
+                        GetUpsCost = "Error: " & strContent(byteResult) & " (-6)"
                     Case Else
                         GetUpsCost = "Error: Invalid response: " & byteResult & " (-7)"
                 End Select
@@ -65,7 +65,7 @@ Class clsShipCost
         Exit Function
 
 
-L0:
+ErrorHandler:
         ' Any runtime error ends here with code -3, including a reply too short for
         ' strContent(10).
         GetUpsCost = "Error: " & Err.Description & " (-3)"

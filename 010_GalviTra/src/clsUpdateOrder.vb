@@ -138,7 +138,7 @@ Friend Class clsUpdateOrder
         ' filter, so every item of the order is flagged; order 50 with item 3 adds " AND ItemID =
         ' 3".
         strSql = "UPDATE LineItems SET Deleted = 1 WHERE OrderID = " & lngOrderID
-        If bytItemID > CType(0, Byte) Then strSql &= " AND ItemID = " & bytItemID
+        If bytItemID > 0 Then strSql &= " AND ItemID = " & bytItemID
 
         'open the database and create the command object
         With cnn

@@ -172,7 +172,7 @@ Public Class clsTestForm
         Dim cmProd As SqlClient.SqlCommand
         Dim drProd As SqlClient.SqlDataReader = Nothing
         Dim curItemPrice As Decimal
-        Dim blnOutsourced As Byte
+        Dim bytOutsourced As Byte
         Dim bytStatusID As Byte
         Dim strItemSKU As String
         Dim curNetPrice As Decimal
@@ -181,7 +181,7 @@ Public Class clsTestForm
         Dim intRndNum As Integer
         Dim bytShipToID As Byte
         Dim intShipTos As Short
-        Dim intCtr As Integer
+        Dim intCardCount As Integer
         Dim dtmToday As Date
         Dim intCounter As Integer
 
@@ -293,13 +293,13 @@ Public Class clsTestForm
             "WHERE CustID = " & lngCustID
         With cmCust
             .CommandText = strSQL
-            intCtr = CShort(.ExecuteScalar)
+            intCardCount = CShort(.ExecuteScalar)
         End With
 
         ' Customer ID always has at least 1 card; assign one at random based on the
         ' number of cards returned above
-        If intCtr > 1 Then
-            bytCardID = CByte(intCtr * Rnd())
+        If intCardCount > 1 Then
+            bytCardID = CByte(intCardCount * Rnd())
             If bytCardID < 1 Then bytCardID = 1
         Else
             bytCardID = 1
@@ -404,7 +404,7 @@ Public Class clsTestForm
                 With drProd
                     If .Read = True Then
                         strItemSKU = drProd.GetString(0)
-                        blnOutsourced = CByte(drProd.Item(1))
+                        bytOutsourced = CByte(drProd.Item(1))
                         curItemPrice = drProd.GetDecimal(2)
                         If Left(strItemSKU, 3) = "SPK" Then
                             bytStatusID = 2
@@ -421,7 +421,7 @@ Public Class clsTestForm
                                 bytLineItemID, _
                                 bytStatusID, _
                                 strItemSKU, _
-                                blnOutsourced, _
+                                bytOutsourced, _
                                 curItemPrice, _
                                 0, _
                                 0, _
@@ -435,7 +435,7 @@ Public Class clsTestForm
                                 bytLineItemID, _
                                 bytStatusID, _
                                 strItemSKU, _
-                                blnOutsourced, _
+                                bytOutsourced, _
                                 curItemPrice, _
                                 0, _
                                 0, _
@@ -507,13 +507,13 @@ Exit_This_Sub:
         Dim cmCust As SqlClient.SqlCommand
         Dim cnCust As New SqlClient.SqlConnection
         Dim dtmCardExpDate As Date
-        Dim objRemObj As New OmegaBank.clsOmegaBank
+        Dim objOmegaBank As New OmegaBank.clsOmegaBank
         Dim strServer As String
         Dim intReturnCode As Integer
         Dim drCust As SqlClient.SqlDataReader = Nothing
-        Dim objFulfill As New clsUpdateOrder
-        Dim objWS As New GalviTra.OmegaWSRem.OmegaBank()
-        Dim objADO As New GalviTra.OmegaWSADO.OmegaBank()
+        Dim objUpdate As New clsUpdateOrder
+        Dim objOmegaBankRem As New GalviTra.OmegaWSRem.OmegaBank()
+        Dim objOmegaBankADO As New GalviTra.OmegaWSADO.OmegaBank()
 
         On Error Resume Next
 
@@ -585,19 +585,19 @@ Exit_This_Sub:
                     If chkUseWS.Checked Then
                         If chkUseMiraLix.Checked Then
                             strServer = "bankserver.example"
-                            strMessage = objWS.VerifyOrHold(strServer, _
+                            strMessage = objOmegaBankRem.VerifyOrHold(strServer, _
                                 strNetUser, strNetPwd, 151203, lngOrderID, _
                                 strCardType, strCardNumber, strCardName, _
                                 strZipCode, strExpDate, curOrderTotal, False, blnUseWS)
                         Else
                             strServer = strNetServer
-                            strMessage = objADO.VerifyOrHold(strServer, _
+                            strMessage = objOmegaBankADO.VerifyOrHold(strServer, _
                                 strNetUser, strNetPwd, 151203, lngOrderID, _
                                 strCardType, strCardNumber, strCardName, _
                                 strZipCode, strExpDate, curOrderTotal, False, blnUseWS)
                         End If
                     Else
-                        strMessage = objRemObj.VerifyOrHold(strNetServer, _
+                        strMessage = objOmegaBank.VerifyOrHold(strNetServer, _
                             strNetUser, strNetPwd, 151203, lngOrderID, _
                             strCardType, strCardNumber, strCardName, _
                             strZipCode, strExpDate, curOrderTotal, False, blnUseWS)
@@ -640,7 +640,7 @@ Exit_This_Sub:
                 bytReturnCode = 0
             End If
 
-            intReturnCode = objFulfill.UpdateOrderStatus(strCustServer, _
+            intReturnCode = objUpdate.UpdateOrderStatus(strCustServer, _
             strCustUser, strCustPwd, lngOrderID, bytReturnCode, strMessage, 0)
 
             If bytReturnCode = 12 Then
@@ -654,7 +654,7 @@ Exit_This_Sub:
                 cmdCheckStock.Enabled = False
 
                 ' Delete line items
-                intReturnCode = objFulfill.DeleteLineItem(strCustServer, _
+                intReturnCode = objUpdate.DeleteLineItem(strCustServer, _
                     strCustUser, strCustPwd, lngOrderID, 0)
                 If intReturnCode > 0 Then
                     txtAction.Text = "Send cancel e-mail to customer; " & _
@@ -733,12 +733,12 @@ Exit_Verify_Card:
         Dim cmCust As SqlClient.SqlCommand
         Dim cnCust As New SqlClient.SqlConnection
         Dim blnInStock As Boolean
-        Dim bytStockResults As Short
+        Dim intStockResults As Short
         Dim intUpdateStatus As Integer
         Dim drCust As SqlClient.SqlDataReader = Nothing
-        Dim objDummyFulfill As New clsFulfillOrder
+        Dim objFulfill As New clsFulfillOrder
         Dim blnPastLimit As Boolean
-        Dim strZipCode1 As String
+        Dim strZip As String
         Dim strUpsResponse As String
         Dim strNewStatus As String
         Dim bytNewStatusID As Byte
@@ -790,14 +790,14 @@ Exit_Verify_Card:
         ' If committing, commit the held items and return remaining In Stock quantity
         ' and outsourced flag. Otherwise just check inventory for any items, and
         ' return a flag and current quantity for each item
-        bytStockResults = objDummyFulfill.CheckOrCommit(strProdServer, strProdUser, strProdPwd, _
+        intStockResults = objFulfill.CheckOrCommit(strProdServer, strProdUser, strProdPwd, _
             strLineItemDetails, blnCommit, blnUseWS, blnUseMiraLix, blnUseADODB)
 
-        If bytStockResults < 1 Then
+        If intStockResults < 1 Then
             ' If the stock failed check (e.g., server error), suspend this order and look at
             ' it later
-            bytStockResults = SuspendOrder(99, "Error checking stock (" & _
-                bytStockResults & ")")
+            intStockResults = SuspendOrder(99, "Error checking stock (" & _
+                intStockResults & ")")
             GoTo Exit_This_Sub
         End If
 
@@ -854,16 +854,16 @@ Exit_Verify_Card:
         If blnInStock Or bytCtr > 1 And blnPartShipOK Then
             ' Fetch UPS shipping options and cost. If necessary, divide the packages
             If InStr(strZipCode, "-") > 0 Then
-                strZipCode1 = Left$(strZipCode, InStr(strZipCode, "-") - 1)
+                strZip = Left$(strZipCode, InStr(strZipCode, "-") - 1)
             Else
-                strZipCode1 = strZipCode
+                strZip = strZipCode
             End If
             curShipCharge = 0
             For bytCtr = 0 To UBound(strLineItemDetails, 1) - 1
                 If blnGetUPSCharge And _
                 CShort(strLineItemDetails(bytCtr, 3)) < 50 Then
                     strUpsResponse = objFreight.GetUpsCost("GND", _
-                        strZipCode1, CShort(CShort(strLineItemDetails(bytCtr, 3)) + 1))
+                        strZip, CShort(CShort(strLineItemDetails(bytCtr, 3)) + 1))
 
                     ' The ups fetch routine returns a text message if the cost is zero. So
                     ' if the returned value is numeric and greater than zero, set the
@@ -980,15 +980,15 @@ Exit_This_Sub:
         ' Declares the remainder of the variables needed to pass to this object.
         ' Main routine calls subroutine that requests both procedures (credit card
         ' hold request & remaining status update).
-        Dim objCard As New OmegaBank.clsOmegaBank
+        Dim objOmegaBank As New OmegaBank.clsOmegaBank
         Dim strServer As String
         Dim intNewStatus As Short
         Dim strMessage As String
         Dim intTransID As Integer
         Dim strTransID As String
         Dim strAction As String
-        Dim objRemObj As GalviTra.OmegaWSRem.OmegaBank = New GalviTra.OmegaWSRem.OmegaBank
-        Dim objWS As GalviTra.OmegaWSADO.OmegaBank = New GalviTra.OmegaWSADO.OmegaBank
+        Dim objOmegaBankRem As GalviTra.OmegaWSRem.OmegaBank = New GalviTra.OmegaWSRem.OmegaBank
+        Dim objOmegaBankADO As GalviTra.OmegaWSADO.OmegaBank = New GalviTra.OmegaWSADO.OmegaBank
 
         ' *****************************************************************************
         ' Name       : cmdIssueHolds_Click
@@ -1024,19 +1024,19 @@ Exit_This_Sub:
         If chkUseWS.Checked Then
             If chkUseMiraLix.Checked Then
                 strServer = "bankserver.example"
-                strMessage = objRemObj.VerifyOrHold(strServer, _
+                strMessage = objOmegaBankRem.VerifyOrHold(strServer, _
                 strNetUser, strNetPwd, 151203, lngOrderID, _
                 strCardType, strCardNumber, strCardName, _
                 strZipCode, strExpDate, curOrderTotal, True, blnUseWS)
             Else
                 strServer = strNetServer
-                strMessage = objWS.VerifyOrHold(strServer, _
+                strMessage = objOmegaBankADO.VerifyOrHold(strServer, _
                 strNetUser, strNetPwd, 151203, lngOrderID, _
                 strCardType, strCardNumber, strCardName, _
                 strZipCode, strExpDate, curOrderTotal, True, blnUseWS)
             End If
         Else
-            strMessage = objCard.VerifyOrHold(strNetServer, _
+            strMessage = objOmegaBank.VerifyOrHold(strNetServer, _
             strNetUser, strNetPwd, 151203, lngOrderID, _
             strCardType, strCardNumber, strCardName, _
             strZipCode, strExpDate, curOrderTotal, True, blnUseWS)
