@@ -568,9 +568,9 @@ Exit_This_Sub:
             ' Read again to get the card number, etc.
             If .Read Then
                 dtmCardExpDate = .GetDateTime(3)
-                If DateDiff(DateInterval.Day, CDate(Today), dtmCardExpDate) < 7 Then
+                If DateDiff(DateInterval.Day, Today, dtmCardExpDate) < 7 Then
                     strMessage = lngOrderID & " Unable to process: Card expires in " & _
-                        DateDiff(DateInterval.Day, CDate(Today), dtmCardExpDate) & " days (13)."
+                        DateDiff(DateInterval.Day, Today, dtmCardExpDate) & " days (13)."
                     .Close()
                 Else
                     strCardNumber = .GetString(0)
