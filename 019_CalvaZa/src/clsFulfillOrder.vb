@@ -164,7 +164,7 @@ Cleanup:
       Dim strError, strStock, strBrandID As String
       Dim nodeAvail As IXMLDOMNodeList
       Dim nodeQty As IXMLDOMNode
-      Dim oBeta2, oAlpha2, oGamma2 As Object
+      Dim objBeta, objAlpha, objGamma As Object
       Dim AlphaProxy As New GarveVan.clsGarveVan
       Dim BetaProxy As New GarveVan.clsGarveVan
       Dim GammaProxy As New GarveVan.clsGarveVan
@@ -193,18 +193,18 @@ Cleanup:
       ' error under On Error Resume Next.
       If blnUseWS Then
          If blnUseMiralix Then
-            oAlpha2 = MiralixRemAlpha
-            oBeta2 = MiralixRemBeta
-            oGamma2 = MiralixRemGamma
+            objAlpha = MiralixRemAlpha
+            objBeta = MiralixRemBeta
+            objGamma = MiralixRemGamma
          Else
-            oAlpha2 = MiralixADOAlpha
-            oBeta2 = MiralixADOBeta
-            oGamma2 = MiralixADOGamma
+            objAlpha = MiralixADOAlpha
+            objBeta = MiralixADOBeta
+            objGamma = MiralixADOGamma
          End If
       Else
-         oAlpha2 = AlphaProxy
-         oBeta2 = BetaProxy
-         oGamma2 = GammaProxy
+         objAlpha = AlphaProxy
+         objBeta = BetaProxy
+         objGamma = GammaProxy
       End If
 
       strError = "Data Source=" & strProdServer & ";Initial " & _
@@ -253,11 +253,11 @@ Cleanup:
                         ' leaves the response empty, which later reads as zero stock.
                         Select Case .GetString(0)
                            Case "ALPH"
-                              strSKUs(i, 2) = oAlpha2.CheckStock(.GetString(2), .GetString(3), .GetString(4), .GetString(5), strSKU, blnUseWS)
+                              strSKUs(i, 2) = objAlpha.CheckStock(.GetString(2), .GetString(3), .GetString(4), .GetString(5), strSKU, blnUseWS)
                            Case "BETA"
-                              strSKUs(i, 2) = oBeta2.CheckStock(.GetString(2), .GetString(3), .GetString(4), .GetString(5), strSKU, blnUseWS)
+                              strSKUs(i, 2) = objBeta.CheckStock(.GetString(2), .GetString(3), .GetString(4), .GetString(5), strSKU, blnUseWS)
                            Case "GAMM"
-                              strSKUs(i, 2) = oGamma2.CheckStock(.GetString(2), .GetString(3), .GetString(4), .GetString(5), strSKU, blnUseWS)
+                              strSKUs(i, 2) = objGamma.CheckStock(.GetString(2), .GetString(3), .GetString(4), .GetString(5), strSKU, blnUseWS)
                            Case Else
                         End Select
                      Else
@@ -429,7 +429,7 @@ Cleanup:
       Dim cnnProd2 As Connection = New Connection
       Dim bln24Hour As Boolean
       Dim bolFullyCommitted As Boolean = True
-      Dim Index As String
+      Dim strServer As String
       Dim BankProxyLocal As New OmegaBank.clsOmegaBank
       Dim BankProxyRem As New OmegaWSRem.OmegaBank
       Dim BankProxyADO As New OmegaWSADO.OmegaBank
@@ -784,15 +784,15 @@ Cleanup:
       If blnUseWS Then
          If blnUseMiraLix Then
             ' Use the MiraLix Consumer Electronics Web Service
-            Index = "MIRALIX-MS7"
+            strServer = "MIRALIX-MS7"
             ' This path passes the total as Decimal; the other two paths convert it to Single.
-            strStatusBank = BankProxyADO.ChargeOrCredit(Index, strNetUser, strNetPwd, _
+            strStatusBank = BankProxyADO.ChargeOrCredit(strServer, strNetUser, strNetPwd, _
                151203, lngOrderID, strCardNumber, lngCCTransID, curTotal, _
                bolFullyCommitted, False, blnUseWS)
          Else
             ' Use the remoting server
-            Index = strNetServer
-            strStatusBank = BankProxyRem.ChargeOrCredit(Index, strNetUser, strNetPwd, _
+            strServer = strNetServer
+            strStatusBank = BankProxyRem.ChargeOrCredit(strServer, strNetUser, strNetPwd, _
                151203, lngOrderID, strCardNumber, lngCCTransID, CType(curTotal, Single), _
                bolFullyCommitted, False, blnUseWS)
          End If
@@ -1269,7 +1269,7 @@ Cleanup:
       Dim rstPO As Recordset = New Recordset
       Dim rstDist As Recordset = New Recordset
       Dim doc As New DOMDocument40
-      Dim oBeta2, oAlpha2, oGamma2 As Object
+      Dim objBeta, objAlpha, objGamma As Object
       Dim AlphaProxy As New GarveVan.clsGarveVan
       Dim BetaProxy As New GarveVan.clsGarveVan
       Dim GammaProxy As New GarveVan.clsGarveVan
@@ -1286,18 +1286,18 @@ Cleanup:
       ' PlaceOrder with the same six arguments.
       If blnUseWS Then
          If blnUseMiraLix Then
-            oAlpha2 = MiralixRemAlpha
-            oBeta2 = MiralixRemBeta
-            oGamma2 = MiralixRemGamma
+            objAlpha = MiralixRemAlpha
+            objBeta = MiralixRemBeta
+            objGamma = MiralixRemGamma
          Else
-            oAlpha2 = MiralixADOAlpha
-            oBeta2 = MiralixADOBeta
-            oGamma2 = MiralixADOGamma
+            objAlpha = MiralixADOAlpha
+            objBeta = MiralixADOBeta
+            objGamma = MiralixADOGamma
          End If
       Else
-         oAlpha2 = AlphaProxy
-         oBeta2 = BetaProxy
-         oGamma2 = GammaProxy
+         objAlpha = AlphaProxy
+         objBeta = BetaProxy
+         objGamma = GammaProxy
       End If
 
       strProvider = "Provider=SQLOLEDB;Data Source=" & _
@@ -1458,11 +1458,11 @@ Cleanup:
          If .parseError.errorCode = 0 Then
             Select Case strDistID
                Case "AlphaDist"
-                  strMsg = oAlpha2.PlaceOrder(strDistServer, strDistID, strDistUser, strDistPwd, strMsg, blnUseWS)
+                  strMsg = objAlpha.PlaceOrder(strDistServer, strDistID, strDistUser, strDistPwd, strMsg, blnUseWS)
                Case "BetaDist"
-                  strMsg = oBeta2.PlaceOrder(strDistServer, strDistID, strDistUser, strDistPwd, strMsg, blnUseWS)
+                  strMsg = objBeta.PlaceOrder(strDistServer, strDistID, strDistUser, strDistPwd, strMsg, blnUseWS)
                Case "GarveVan"
-                  strMsg = oGamma2.PlaceOrder(strDistServer, strDistID, strDistUser, strDistPwd, strMsg, blnUseWS)
+                  strMsg = objGamma.PlaceOrder(strDistServer, strDistID, strDistUser, strDistPwd, strMsg, blnUseWS)
                Case Else
             End Select
             If blnUseWS = True Then

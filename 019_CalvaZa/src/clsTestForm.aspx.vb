@@ -197,7 +197,6 @@ Public Class clsTestForm
         Dim intAttempts, lngItemID As Integer
         Dim shpShipToID As Short
         Dim strSKU As String
-        Dim strNotes As String
         Dim decLineItemTotal, decNetPrice As Decimal
         Dim blnBegTran As Boolean
 
@@ -482,7 +481,7 @@ leavecmdNewOrder_Click:
             If .Read() Then
                 'Get the card expiration date. Check that card has at least 7 days
                 '  left before it expires.
-                dtmExpDate = .GetDateTime(CInt(3))
+                dtmExpDate = .GetDateTime(3)
                 lngCardExpires = DateDiff(DateInterval.Day, Today, dtmExpDate)
                 If lngCardExpires < 7 Then
                     strTransactMsg = CStr(lngOrderID) & " Unable to process: Card expires in " & _
@@ -833,7 +832,7 @@ leaveCheckOrHoldStock:
         Dim intError As Short
         Dim strServer As String
         Dim objOmegaBank As New OmegaBank.clsOmegaBank
-        Dim objOmegaBankSoap As New CalvaZa.OmegaWSRem.OmegaBank
+        Dim objOmegaBankRem As New CalvaZa.OmegaWSRem.OmegaBank
         Dim objOmegaBankADO As New CalvaZa.OmegaWSADO.OmegaBank
         Dim strActionMsg, strTemp, strHold As String
 
@@ -853,7 +852,7 @@ leaveCheckOrHoldStock:
             If chkUseMiraLix.Checked Then
                 'Verify that the remote server is OK and has available credit
                 strServer = "remotedb.example"
-                strHold = objOmegaBankSoap.VerifyOrHold(strServer, strNetUser, _
+                strHold = objOmegaBankRem.VerifyOrHold(strServer, strNetUser, _
                     strNetPwd, 151203, lngOrderID, strCardType, strCardNumber, _
                     strCardName, strZipCode, strExpDate, curOrderTotal, _
                     True, blnUseWS)
