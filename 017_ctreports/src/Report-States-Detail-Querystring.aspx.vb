@@ -106,8 +106,8 @@ Public Class frmOrders2
     Private Sub cmdResponse_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdResponse.Click
         Dim ws As New IXVERAReports.ReportsWS
         Dim au As New IXVERAReports.Authenticate
-        Dim ws2 As New RemReports.ReportsWS
-        Dim au2 As New RemReports.Authenticate
+        Dim wsRem As New RemReports.ReportsWS
+        Dim auRem As New RemReports.Authenticate
 
 
         ' Built from item values, for example year 2001 gives "2001 <interval> Orders by
@@ -162,7 +162,7 @@ Public Class frmOrders2
         ' Local and remote proxies have separate Authenticate types, so each one needs its own
         ' header object.
         If (chkRemoteWS.Checked) Then
-            With au2
+            With auRem
                 .ServerName = "MIRALIX-MS7"
                 .UserName = txtUserID.Text
                 .Password = txtPassword.Text
@@ -170,9 +170,9 @@ Public Class frmOrders2
 
             ' The header must be assigned before TimeSeriesReport is called, because it is sent
             ' with that call.
-            ws2.AuthenticateValue = au2
+            wsRem.AuthenticateValue = auRem
 
-            Call FillTable(ws2.TimeSeriesReport(strXML))
+            Call FillTable(wsRem.TimeSeriesReport(strXML))
 
         Else
 
