@@ -7,12 +7,12 @@ Friend Class clsShipCost
     Public Function GetUpsCost(ByVal strShipTypeCode As String, ByVal strZipCode As String, ByVal intWeight As Short) As String
 
         Dim astrResult() As String
-        Dim bytResult As Byte, strResponse As String
+        Dim bytResult As Byte, strUrl As String
         Dim objHTTP As New MSXML2.ServerXMLHTTP40Class
 
         On Error GoTo InvalidRequestErr
 
-        strResponse = "http://www.ups.com/using/services/rave/qcostcgi.cgi?accept_UPS_license_agreement=yes" & _
+        strUrl = "http://www.ups.com/using/services/rave/qcostcgi.cgi?accept_UPS_license_agreement=yes" & _
                       "&10_action=3&13_product=" & strShipTypeCode & "&14_origCountry=US&15_origPostal=75041" & _
                       "&19_destPostal=" & strZipCode & "&22_destCountry=US&23_weight=" & intWeight & "&49_residential=1"
 
@@ -21,7 +21,7 @@ Friend Class clsShipCost
             ' Timeouts are in milliseconds for resolve, connect, send and receive. A stalled
             ' request raises an error that jumps to InvalidRequestErr and returns -3.
             .setTimeouts(5000, 5000, 5000, 10000)
-            .open("GET", strResponse)
+            .open("GET", strUrl)
             .send()
             ' HTTP 4xx and 5xx responses return -8 before the body is parsed.
             If .status >= 400 And .status <= 599 Then
@@ -39,9 +39,9 @@ Friend Class clsShipCost
             Case 3                  'Success, no Error Code - no error
                 ' A response with fewer than 11 fields raises an error here, which also ends in
                 ' -3.
-                GetUpsCost = CStr(astrResult(10))   'Returns monetary value only
+                GetUpsCost = astrResult(10)   'Returns monetary value only
             Case 4                  'Success, returns Error Code - perfectly acceptable result
-                GetUpsCost = CStr(astrResult(10))   'Returns monetary value only
+                GetUpsCost = astrResult(10)   'Returns monetary value only
             Case 5                  'Invalid access license - should never happen!  Unrecoverable error.
                 GetUpsCost = "Error: " & astrResult(5) & " (-5)"
             Case 6                  'Invalid document - problem with request or usage.  Unrecoverable error.
