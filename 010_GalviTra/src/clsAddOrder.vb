@@ -165,7 +165,7 @@ Friend Class clsAddOrder
 
         ' Any required date in year 1899, such as #12/30/1899#, stores NULL. A default Date (year
         ' 1) is written as a real date.
-        If DateAndTime.Year(datRequiredDate) = 1899 Then
+        If Year(datRequiredDate) = 1899 Then
             strSQL = strSQL & "NULL"
         Else
             strSQL = strSQL & "@RequiredDate"
