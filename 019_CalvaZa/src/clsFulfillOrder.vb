@@ -27,8 +27,8 @@ Public Class clsFulfillOrder
       '          otherwise, use the .NET remoting server at MiraLix-NET
       '    blnUseADODB - if True, use ADO for operations that involve selection and then an
       '          update.
-      Dim lngRowsAffected, lngRecordsTotal As Integer
-      Dim strSQL, strSKU, strCnn As String
+      Dim lngRowsAffected, lngInStock As Integer
+      Dim strSQL, strItemSQL, strCnn As String
       Dim rstItem As SqlClient.SqlDataReader
       Dim cnnIXVERA As New SqlClient.SqlConnection
       Dim cmdIXVERA As SqlClient.SqlCommand
@@ -56,10 +56,10 @@ Public Class clsFulfillOrder
             trnCommit = .BeginTransaction()
          End If
          For i = 0 To UBound(astrLineItems) - 1
-            strSKU = strSQL & SqlText(astrLineItems(i, 0))
+            strItemSQL = strSQL & SqlText(astrLineItems(i, 0))
             With cmdIXVERA
                .CommandType = CommandType.Text
-               .CommandText = strSKU
+               .CommandText = strItemSQL
                If blnCommit Then
                   .Transaction = trnCommit
                End If
@@ -80,11 +80,11 @@ Public Class clsFulfillOrder
                         blnUseMiraLix, blnUseADODB)
                   Else
                      ' House item
-                     lngRecordsTotal = .GetInt16(3) + .GetInt16(4) - _
+                     lngInStock = .GetInt16(3) + .GetInt16(4) - _
                         .GetInt16(5) - .GetInt16(6)
                      ' The requested quantity is converted to Byte, so it must be a whole number
                      ' from 0 to 255.
-                     If lngRecordsTotal >= CType(astrLineItems(i, 1), Byte) Then
+                     If lngInStock >= CType(astrLineItems(i, 1), Byte) Then
                         astrLineItems(i, 2) = "Yes"
                      Else
                         astrLineItems(i, 2) = "No"
@@ -93,11 +93,11 @@ Public Class clsFulfillOrder
                      If blnCommit And astrLineItems(i, 2) = "Yes" Then
                         ' Commit the item
                         .Close()
-                        strSKU = "UPDATE Products SET CommittedNow = " & _
+                        strItemSQL = "UPDATE Products SET CommittedNow = " & _
                            "CommittedNow + " & SqlText(astrLineItems(i, 1)) & _
                            "WHERE SKU = " & SqlText(astrLineItems(i, 0))
                         With cmdIXVERA
-                           .CommandText = strSKU
+                           .CommandText = strItemSQL
                            lngRowsAffected = .ExecuteNonQuery()
                         End With
                         ' Exactly one Products row must change. Zero or several rows roll back
