@@ -159,7 +159,7 @@ Public Function PlaceOrder(ByVal strServer As String, ByVal strDatabase As Strin
     Dim oCon As New SqlConnection, oDoc As New MSXML2.DOMDocument40
     Dim sConnection As String, sSQL As String, custPurchOrder As String, custOrderDate As String, vOrder(,) As String, nLines As Integer, cntrLine As Integer
     Dim oCmd As SqlCommand, Response As String, rsQty As Short, oTrans As SqlTransaction
-    Dim allItemsFilled As Boolean, cntrRecords As Integer, custLineNo As String, custInvoice As String, custPartialShipOK As String
+    Dim allItemsFilled As Boolean, custLineNo As String, custInvoice As String, custPartialShipOK As String
     Dim arrOut As MSXML2.IXMLDOMNodeList, oNode As MSXML2.IXMLDOMNode, oNode2 As MSXML2.IXMLDOMNode, oResult As MSXML2.IXMLDOMNode
 
     vOrder = New String(10, 2) {}
@@ -247,7 +247,7 @@ Public Function PlaceOrder(ByVal strServer As String, ByVal strDatabase As Strin
                     sSQL = "UPDATE Products SET Quantity = Quantity - @Qty WHERE SKU=@SKU"
                     .CommandText = sSQL
                     .Parameters.AddWithValue("@Qty", CShort(vOrder(cntrLine, 1)))
-                    cntrRecords = .ExecuteNonQuery()
+                    .ExecuteNonQuery()
                 Else
                     'Quantity ordered is greater than available: modify customer request
                     vOrder(cntrLine, 1) = "0"
